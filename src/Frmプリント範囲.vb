@@ -83,6 +83,11 @@ Namespace Frmプリント範囲
         Public Sub subFkey_Function()
         End Sub
 
+        ''' <summary>キー（1..12 = F1..F12、13..24 = Shift+F1..F12）の処理：有効なキーは Frmプリント範囲_Out</summary>
+        Public Sub subFkey_Out(ByVal intKey As Integer)
+            If Fkey(intKey) Then RaiseEvent Frmプリント範囲_Out(intKey)
+        End Sub
+
         Public Sub Sub店舗自由選択()
         End Sub
 
