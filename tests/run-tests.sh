@@ -17,6 +17,6 @@ trap 'as_pg "$PGBIN/pg_ctl" -D "$DATA/db" -m immediate stop >/dev/null; rm -rf "
 psql -q -h localhost -p "$PORT" -U postgres -c "CREATE ROLE mt2163 LOGIN PASSWORD 'mt2163'" -c "CREATE DATABASE mt2163 OWNER mt2163"
 psql -q -v ON_ERROR_STOP=1 -h localhost -p "$PORT" -U mt2163 -d mt2163 -f src/schema.sql >/dev/null
 export MT2163_TEST_DB="Host=localhost;Port=$PORT;Database=mt2163;Username=mt2163;Password=mt2163"
-export LANG=ja_JP.UTF-8 MONO_IOMAP=all
+export LANG=ja_JP.UTF-8 MONO_IOMAP=all DOTNET_CLI_UI_LANGUAGE=en
 # fd 9 (the lock) is closed for the test processes, so a killed run frees the lock.
 timeout -k 20 "${MT2163_TEST_TIMEOUT:-900}" xvfb-run -a -s "-screen 0 1280x1024x24" dotnet test tests/MT2163.Tests "$@" 9>&-

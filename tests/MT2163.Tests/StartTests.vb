@@ -17,12 +17,14 @@ Public Class StartTests
                           Assert.Equal(4, gint期首)
                           gstrIniCSV_WRITE_PATHLast = "/tmp/last"
                           frm.glngIni担当者 = 7
+                          frm.subFkey_Out(1)
                       End Sub)
         Assert.Equal("MT2163日別店舗月間会計表", strTitle)
         Assert.True(File.Exists(str画面定義File))
 
-        ' End wrote the operator and the last CSV folder back to the settings file.
+        ' F1 ended the program, and the end wrote the operator and the last CSV folder back to the settings file.
         Dim strIni As String = File.ReadAllText(strIniFile, Shift_JIS)
+        Assert.Contains("<Xml担当者>00007</Xml担当者>", strIni)
         Assert.Contains("<XmlCSV_WRITE_PATHLast>/tmp/last</XmlCSV_WRITE_PATHLast>", strIni)
 
         ' The second start reads the definition file that the first one wrote.
