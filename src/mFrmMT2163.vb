@@ -147,6 +147,7 @@ Partial Public Class mFrmMT2163
         gintIni会社 = CInt(gobjCommDB.Xml初期設定.Xml会社)
         gintIni店舗 = CInt(gobjCommDB.Xml初期設定.Xml店舗)
         gstrIni名称 = gobjCommDB.Xml初期設定.Xml名称
+        gstrName = gstrIni名称
         gintIni端末 = CInt(gobjCommDB.Xml初期設定.Xml端末)
         gstrIni端末名称 = gobjCommDB.Xml初期設定.Xml端末名称
         glngIni担当者 = CLng(gobjCommDB.Xml初期設定.Xml担当者)
@@ -213,6 +214,9 @@ Partial Public Class mFrmMT2163
 #End Region
 
     Private Sub FrmMT2163_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
+
+        ' Mono raises Shown even after Load closed the form; FormClosed has then cleared the dialog.
+        If gFrmプリント範囲 Is Nothing Then Exit Sub
 
         With gFrmプリント範囲
 
@@ -382,6 +386,9 @@ Partial Public Class mFrmMT2163
             ' the dialog returns, the program closes.
             .ShowDialog()
 
+            ' Mono ignores Close on a disabled form.
+            Me.Enabled = True
+
             Me.Close()
         End With
 
@@ -471,6 +478,7 @@ Partial Public Class mFrmMT2163
 
                 End With
                 objStreamReader.Close()
+                Me.Enabled = True
                 Me.Close()
                 Exit Sub
             End Try
@@ -1021,6 +1029,8 @@ Partial Public Class mFrmMT2163
 
     Public Sub gFrmプリント範囲_Rbn1Chg(ByVal e As Integer)
 
+        gintRbn1_Type = e
+
         Select Case e
             Case 1
 
@@ -1038,6 +1048,8 @@ Partial Public Class mFrmMT2163
 
     Public Sub gFrmプリント範囲_Rbn2Chg(ByVal e As Integer)
 
+        gintRbn2_Type = e
+
         Select Case e
             Case 1
 
@@ -1053,6 +1065,8 @@ Partial Public Class mFrmMT2163
     End Sub
 
     Public Sub gFrmプリント範囲_Rbn3Chg(ByVal e As Integer)
+
+        gintRbn3_Type = e
 
         Select Case e
             Case 1
