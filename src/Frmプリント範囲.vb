@@ -486,7 +486,7 @@ Namespace Frmプリント範囲
                 frm.CancelButton = btn取消
                 frm.Controls.AddRange({txt, btnOK, btn取消})
 
-                If frm.ShowDialog() = DialogResult.OK Then fnc担当者入力 = txt.Text.Trim
+                If frm.ShowDialog(Me) = DialogResult.OK Then fnc担当者入力 = txt.Text.Trim
             End Using
 
         End Function
