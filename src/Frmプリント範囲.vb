@@ -468,13 +468,15 @@ Namespace Frmプリント範囲
 
             fnc担当者入力 = ""
 
-            Using frm As New Form, txt As New NnsTextBox.NnsTextBox, btnOK As New Button, btn取消 As New Button
+            Using frm As New Form, txt As New NnsTextBox.NnsTextBox, btnOK As New Button, btn取消 As New Button, lbl As New Label
                 frm.Text = "担当者入力"
                 frm.FormBorderStyle = FormBorderStyle.FixedDialog
                 frm.StartPosition = FormStartPosition.CenterParent
                 frm.ClientSize = New Size(280, 84)
                 txt.MaxByte = 5
-                txt.SetBounds(12, 12, 80, 24)
+                txt.SetBounds(100, 12, 80, 24)
+                lbl.Text = "担当者コード:"
+                lbl.SetBounds(12, 16, 88, 20)
                 txt.Text = Format(glngIni担当者, "00000")
                 btnOK.Text = "OK"
                 btnOK.DialogResult = DialogResult.OK
@@ -484,7 +486,7 @@ Namespace Frmプリント範囲
                 btn取消.SetBounds(188, 46, 80, 28)
                 frm.AcceptButton = btnOK
                 frm.CancelButton = btn取消
-                frm.Controls.AddRange({txt, btnOK, btn取消})
+                frm.Controls.AddRange({txt, btnOK, btn取消, lbl})
 
                 If frm.ShowDialog(Me) = DialogResult.OK Then fnc担当者入力 = txt.Text.Trim
             End Using

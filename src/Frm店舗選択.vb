@@ -20,7 +20,7 @@ Namespace Frmプリント範囲
 
             Me.ClientSize = New Size(320, 400)
             Me.FormBorderStyle = FormBorderStyle.FixedDialog
-            Me.StartPosition = FormStartPosition.CenterParent
+            Me.StartPosition = FormStartPosition.CenterScreen
             Me.MaximizeBox = False
             Me.MinimizeBox = False
 
