@@ -147,6 +147,7 @@ Partial Public Class mFrmMT2163
         gintIni会社 = CInt(gobjCommDB.Xml初期設定.Xml会社)
         gintIni店舗 = CInt(gobjCommDB.Xml初期設定.Xml店舗)
         gstrIni名称 = gobjCommDB.Xml初期設定.Xml名称
+        gstrName = gstrIni名称
         gintIni端末 = CInt(gobjCommDB.Xml初期設定.Xml端末)
         gstrIni端末名称 = gobjCommDB.Xml初期設定.Xml端末名称
         glngIni担当者 = CLng(gobjCommDB.Xml初期設定.Xml担当者)
@@ -1028,6 +1029,8 @@ Partial Public Class mFrmMT2163
 
     Public Sub gFrmプリント範囲_Rbn1Chg(ByVal e As Integer)
 
+        gintRbn1_Type = e
+
         Select Case e
             Case 1
 
@@ -1045,6 +1048,8 @@ Partial Public Class mFrmMT2163
 
     Public Sub gFrmプリント範囲_Rbn2Chg(ByVal e As Integer)
 
+        gintRbn2_Type = e
+
         Select Case e
             Case 1
 
@@ -1060,6 +1065,8 @@ Partial Public Class mFrmMT2163
     End Sub
 
     Public Sub gFrmプリント範囲_Rbn3Chg(ByVal e As Integer)
+
+        gintRbn3_Type = e
 
         Select Case e
             Case 1
