@@ -214,6 +214,9 @@ Partial Public Class mFrmMT2163
 
     Private Sub FrmMT2163_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
 
+        ' Mono raises Shown even after Load closed the form; FormClosed has then cleared the dialog.
+        If gFrmプリント範囲 Is Nothing Then Exit Sub
+
         With gFrmプリント範囲
 
             AddHandler .Frmプリント範囲_ShownGo, AddressOf gFrmプリント範囲_ShownGo
@@ -382,6 +385,9 @@ Partial Public Class mFrmMT2163
             ' the dialog returns, the program closes.
             .ShowDialog()
 
+            ' Mono ignores Close on a disabled form.
+            Me.Enabled = True
+
             Me.Close()
         End With
 
@@ -471,6 +477,7 @@ Partial Public Class mFrmMT2163
 
                 End With
                 objStreamReader.Close()
+                Me.Enabled = True
                 Me.Close()
                 Exit Sub
             End Try
@@ -1240,7 +1247,7 @@ Partial Public Class mFrmMT2163
         strData = ""
         strData = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "(" & gFrmプリント範囲.txt年月From.Text.Trim & ")(" & gstrPGMID & ")" & vbCrLf
 
-        If gobjCommDB.pfcCSV_Write_Item(gstrPGMID, False, strData) Then
+        If gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, strData) Then
         Else
 
             With gobjCommDB

@@ -18,4 +18,5 @@ psql -q -h localhost -p "$PORT" -U postgres -c "CREATE ROLE mt2163 LOGIN PASSWOR
 psql -q -v ON_ERROR_STOP=1 -h localhost -p "$PORT" -U mt2163 -d mt2163 -f src/schema.sql >/dev/null
 export MT2163_TEST_DB="Host=localhost;Port=$PORT;Database=mt2163;Username=mt2163;Password=mt2163"
 export LANG=ja_JP.UTF-8 MONO_IOMAP=all
-timeout "${MT2163_TEST_TIMEOUT:-2400}" xvfb-run -a -s "-screen 0 1280x1024x24" dotnet test tests/MT2163.Tests "$@"
+# fd 9 (the lock) is closed for the test processes, so a killed run frees the lock.
+timeout -k 20 "${MT2163_TEST_TIMEOUT:-900}" xvfb-run -a -s "-screen 0 1280x1024x24" dotnet test tests/MT2163.Tests "$@" 9>&-

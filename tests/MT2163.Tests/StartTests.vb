@@ -80,4 +80,63 @@ Public Class StartTests
                      fncStartFault(Sub(strDir) File.WriteAllText(Path.Combine(strDir, "INI", "MT2163_日別店舗月間会計表.xml"), "<XmlData>", Shift_JIS)))
     End Sub
 
+    <Fact>
+    Public Sub 締日_AccountingMonthOfADate()
+        Dim obj日付 As New cls日付管理
+        Dim fnc月 = Function(int締日 As Integer, intDate As Integer) As String
+                       obj日付.mint締日 = int締日
+                       obj日付.mintStartDate = intDate
+                       obj日付.Fnc年月範囲取得()
+                       Return obj日付.mintStart月日付 & "-" & obj日付.mintEnd月日付
+                   End Function
+        Assert.Equal("20261101-20261130", fnc月(0, 20261115))
+        Assert.Equal("20261021-20261120", fnc月(20, 20261120))
+        Assert.Equal("20261121-20261220", fnc月(20, 20261121))
+        Assert.Equal("20260201-20260228", fnc月(31, 20260210))
+        Assert.Equal("20260121-20260220", fnc月(20, 20260205))
+
+        obj日付.mintStartDate = 20261130 : obj日付.mintEndDate = 20261201
+        Assert.True(obj日付.Fnc日付範囲取得())
+        obj日付.mintEndDate = 20261129
+        Assert.False(obj日付.Fnc日付範囲取得())
+        obj日付.mintEndDate = 20260230
+        Assert.False(obj日付.Fnc日付範囲取得())
+    End Sub
+
+    <Fact>
+    Public Sub Masters_StoresMessagesNamesWeather()
+        subDbReset()
+        subSql("INSERT INTO M_TENPO (KAISYA, TENPO, TENPO_NM) VALUES (1, 1, '渋谷店'), (1, 2, '新宿店'), (1, 3, '池袋店'), (2, 1, '他社店')")
+        subSql("INSERT INTO T_TENKI (KAISYA, TENPO, HIZUKE, TENKI) VALUES (1, 2, 20261103, '晴れ')")
+        subGlobalReset()
+        gintIni会社 = 1
+        gobjCommDB.mcnnMate = New NpgsqlConnection(strConn)
+        gobjCommDB.mcnnMate.Open()
+        Try
+            Dim fnc店舗 = Function(blnItem As Boolean, blnAll As Boolean) As String
+                             Dim dtb As New DataTable
+                             gobjTenpo.mcnnMate = gobjCommDB.mcnnMate
+                             gobjTenpo.mintKAISYA = 1
+                             gobjTenpo.FncTENPO_DataTable_Get(dtb, blnItem, blnAll, 2, 99999)
+                             Return String.Join(",", dtb.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("TENPO"))))
+                         End Function
+            Assert.Equal("2,3,99999", fnc店舗(True, True))
+            Assert.Equal("2,3", fnc店舗(True, False))
+            Assert.Equal("99999", fnc店舗(False, True))
+            Assert.Equal("", fnc店舗(False, False))
+
+            Assert.True(gobjCommDB.FncGET_MSG(MSG_I_17, MSG_I_17))
+            Assert.Equal("入力エラーがあります。訂正してください。", gobjCommDB.mstrMsg_1)
+            Assert.False(gobjCommDB.FncGET_MSG(99, 99))
+            Assert.Equal("", gobjCommDB.mstrMsg_1)
+
+            Assert.Equal("新宿店", FncTenpo_Nm_Get(2))
+            Assert.Equal("", FncTenpo_Nm_Get(4))
+            Assert.Equal("晴れ", FncTenki_Get(2, 20261103))
+            Assert.Equal("", FncTenki_Get(2, 20261104))
+        Finally
+            gobjCommDB.mcnnMate.Close()
+        End Try
+    End Sub
+
 End Class
