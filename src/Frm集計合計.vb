@@ -26,7 +26,7 @@ Public Class Frm集計合計
     Private mlbl As New Label
     Private mpbr As New ProgressBar
     Private mbtn中止 As New Button
-    Private mcts As Threading.CancellationTokenSource
+    Private mcmd As NpgsqlCommand
     Private mblnRun As Boolean
 
     Public Structure udtPara基本
@@ -77,9 +77,10 @@ Public Class Frm集計合計
         If Me.Visible Then
             gblnCancel = False
             mblnRun = True
-            mcts = New Threading.CancellationTokenSource
             If gobjCommDB.FncGET_MSG(MSG_I_37, MSG_I_37) Then mlbl.Text = gobjCommDB.mstrMsg_1
-            Me.BeginInvoke(New MethodInvoker(AddressOf sub集計実行))
+            mcmd = New NpgsqlCommand("", gcnnMate)
+            sub集計SQL作成(mcmd)
+            Threading.Tasks.Task.Run(AddressOf sub集計実行)
         End If
 
     End Sub
@@ -89,7 +90,7 @@ Public Class Frm集計合計
 
         If mblnRun Then
             gblnCancel = True
-            mcts.Cancel()
+            mcmd.Cancel()
             e.Cancel = True
         End If
 
@@ -185,31 +186,33 @@ Public Class Frm集計合計
 
     End Sub
 
-    ''' <summary>問合せを１回行い、結果を gudtOutTable_1 へ。失敗（中止を含む）は gblnCancel。</summary>
-    Private Async Sub sub集計実行()
+    ''' <summary>
+    ''' 問合せを１回行い、結果を gudtOutTable_1 へ（画面を止めないよう別スレッドで）。失敗（中止を含む）は
+    ''' gblnCancel。終われば画面のスレッドで閉じる。
+    ''' </summary>
+    Private Sub sub集計実行()
+
+        Dim dtb As New DataTable
 
         Try
-            Using cmd As New NpgsqlCommand("", gcnnMate)
-                sub集計SQL作成(cmd)
-                Using dr As NpgsqlDataReader = Await cmd.ExecuteReaderAsync(mcts.Token)
-                    Dim dtb As New DataTable
-                    Dim obj(dr.FieldCount - 1) As Object
-                    For inti As Integer = 0 To dr.FieldCount - 1
-                        dtb.Columns.Add(dr.GetName(inti), dr.GetFieldType(inti))
-                    Next
-                    While Await dr.ReadAsync(mcts.Token)
-                        dr.GetValues(obj)
-                        dtb.Rows.Add(obj)
-                    End While
-                    gudtOutTable_1 = dtb
-                End Using
+            Using dr As NpgsqlDataReader = mcmd.ExecuteReader()
+                Dim obj(dr.FieldCount - 1) As Object
+                For inti As Integer = 0 To dr.FieldCount - 1
+                    dtb.Columns.Add(dr.GetName(inti), dr.GetFieldType(inti))
+                Next
+                While dr.Read()
+                    dr.GetValues(obj)
+                    dtb.Rows.Add(obj)
+                End While
             End Using
+            gudtOutTable_1 = dtb
         Catch ex As Exception
             gblnCancel = True
         End Try
 
+        mcmd.Dispose()
         mblnRun = False
-        Me.Close()
+        Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
 
     End Sub
 #End Region
