@@ -1254,7 +1254,7 @@ Partial Public Class mFrmMT2163
         strData = ""
         strData = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "(" & gFrmプリント範囲.txt年月From.Text.Trim & ")(" & gstrPGMID & ")" & vbCrLf
 
-        If gobjCommDB.pfcCSV_Write_Item(gstrPGMID, False, strData) Then
+        If gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, strData) Then
         Else
 
             With gobjCommDB
