@@ -797,7 +797,7 @@ Public Class RptMT2163_Out
                     End If
                     '2015/02/12 ADD BEGIN
                     '"自由選択"　Fromの表示を追加
-                    If objData.gudt項目Data(i).mintFlag = 10 Or objData.gudt項目Data(i).mintFlag = 10 Then
+                    If objData.gudt項目Data(i).mintFlag = 10 Or objData.gudt項目Data(i).mintFlag = 11 Then
                         intJ = intJ + 1
                         dtbRow = dtbTitle.NewRow
                         dtbRow("POSY") = objData.gudt項目Data(i).mintPosY
