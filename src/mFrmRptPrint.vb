@@ -33,7 +33,11 @@ Public Class mFrmRptPrint
                 '即印字
                 strPrinter = Trim(gstrPrinterNm)
                 If strPrinter = "" Then strPrinter = Trim(gstrIniプリンター)
-                mobjRpt.Document.Print(strPrinter)
+                Try
+                    mobjRpt.Document.Print(strPrinter)
+                Catch ex As Exception
+                    MsgBox(ex.Message)
+                End Try
                 Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
 
             Case 3

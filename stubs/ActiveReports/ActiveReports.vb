@@ -357,8 +357,10 @@ Namespace DataDynamics.ActiveReports
         Public ReadOnly Bookmarks As New Dictionary(Of String, Integer)
         Public PageWidth As Single = 8.27F
         Public PageHeight As Single = 11.69F
-        ''' <summary>When set (tests), Print sends the pages through this controller.</summary>
+        ''' <summary>When set (tests), Print sends the pages through this controller and needs no printer.</summary>
         Public Shared PrintController As System.Drawing.Printing.PrintController
+        ''' <summary>The printer that Print was given ("" = the default printer).</summary>
+        Public PrinterName As String = ""
 
         ''' <summary>The one drawing routine: draws objPage on g in inches from g's origin.</summary>
         Public Shared Sub DrawPage(ByVal g As Graphics, ByVal objPage As Page)
@@ -389,12 +391,17 @@ Namespace DataDynamics.ActiveReports
         ''' <summary>Prints every page to strPrinter ("" = the default printer).</summary>
         Public Sub Print(ByVal strPrinter As String)
             Dim intPage As Integer = 0
+            PrinterName = strPrinter
             Using objDoc As New System.Drawing.Printing.PrintDocument
-                If strPrinter <> "" Then objDoc.PrinterSettings.PrinterName = strPrinter
+                If PrintController IsNot Nothing Then
+                    objDoc.PrintController = PrintController
+                ElseIf strPrinter <> "" Then
+                    If Not System.Drawing.Printing.PrinterSettings.InstalledPrinters.Cast(Of String)().Contains(strPrinter) Then Throw New ArgumentException("プリンター「" & strPrinter & "」がありません。")
+                    objDoc.PrinterSettings.PrinterName = strPrinter
+                End If
                 objDoc.DocumentName = "MT2163"
                 objDoc.DefaultPageSettings.PaperSize = New System.Drawing.Printing.PaperSize("A4", 827, 1169)
                 objDoc.DefaultPageSettings.Landscape = PageWidth > PageHeight
-                If PrintController IsNot Nothing Then objDoc.PrintController = PrintController
                 AddHandler objDoc.PrintPage, Sub(sender, e)
                                                  DrawPage(e.Graphics, Pages(intPage))
                                                  intPage += 1

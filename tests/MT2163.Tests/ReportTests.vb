@@ -1,0 +1,194 @@
+''' <summary>Issue "report": display (F5), print (F6), PDF (F7), the printer setting (Shift+F5) and the report's rules.</summary>
+Public Class ReportTests
+
+    ''' <summary>Stores 1 and 2 with tender names 1 to 3 only.</summary>
+    Private Sub subMasters()
+        subDbReset()
+        subSql("INSERT INTO M_TENPO (KAISYA, TENPO, TENPO_NM) VALUES (1, 1, '本店'), (1, 2, '駅前店')")
+        subSql("INSERT INTO M_SNAME (KAISYA, SMAIN, SSUB, SNAME) VALUES (1, 7, 1, '現金'), (1, 7, 2, 'クレジット'), (1, 7, 3, '商品券')")
+    End Sub
+
+    ''' <summary>gdtbMain as the data passes leave it: stores 1, 2 and 99999, intDays days from 2026/01/01.</summary>
+    Private Sub subMain(ByVal frm As Frmプリント範囲.mFrmプリント範囲, Optional ByVal intDays As Integer = 31)
+        frm.txt年月From.Text = "2026/01"
+        frm.txt店舗From.Text = "1"
+        frm.txt店舗To.Text = "2"
+        gdtbMain.Clear()
+        For Each intTenpo As Integer In {1, 2, 99999}
+            For inti As Integer = 0 To intDays - 1
+                Dim datDay As Date = New Date(2026, 1, 1).AddDays(inti)
+                Dim objRow As DataRow = gdtbMain.NewRow
+                objRow("TENPO") = intTenpo
+                objRow("DATE") = CInt(datDay.ToString("yyyyMMdd"))
+                objRow("YOUBI") = "(" & datDay.ToString("dddd").Substring(0, 1) & ")"
+                objRow("TENKI") = "晴"
+                objRow("KYAKU") = If(intTenpo = 99999, 30, intTenpo * 10)
+                objRow("URI") = 1000
+                objRow("TEN01") = 700
+                objRow("TEN04") = 55555
+                objRow("PIN") = 3
+                gdtbMain.Rows.Add(objRow)
+            Next
+        Next
+    End Sub
+
+    Private Function fncTexts(ByVal objPage As DataDynamics.ActiveReports.Page) As List(Of String)
+        Return objPage.Items.Where(Function(x) x.Kind = 0).Select(Function(x) x.Text.Trim).ToList()
+    End Function
+
+    ''' <summary>The page-number texts of a page: txtPage (if shown) then txtTotalPage.</summary>
+    Private Function fncPageNo(ByVal objPage As DataDynamics.ActiveReports.Page) As String
+        Return String.Join("/", objPage.Items.Where(Function(x) x.PageNumber).Select(Function(x) x.Text))
+    End Function
+
+    ''' <summary>Opens mFrmRptPrint as the host does for gintPrintType and returns it once it closes.</summary>
+    Private Function fncRptPrint(ByVal intType As Integer) As mFrmRptPrint
+        gintPrintType = intType
+        Dim frmRpt As New mFrmRptPrint
+        If intType = 1 Then AddHandler frmRpt.Shown, Sub() frmRpt.BeginInvoke(New MethodInvoker(AddressOf frmRpt.Close))
+        frmRpt.ShowDialog()
+        Return frmRpt
+    End Function
+
+    <Fact>
+    Public Sub F5_Display_ViewerShowsAGroupPerStoreAndTheStoreTotal()
+        subMasters()
+        subIniWrite()
+        Dim objDoc As DataDynamics.ActiveReports.Document = Nothing
+        subRunProgram(Sub(frm)
+                          subMain(frm)
+                          objDoc = fncRptPrint(1).Viewer1.Document
+                      End Sub)
+        Assert.Equal(3, objDoc.Pages.Count)
+        Dim lstText As List(Of String) = fncTexts(objDoc.Pages(0))
+        Assert.Contains("日別店舗月間会計表(2026/01)", lstText)
+        Assert.Contains("MT2163", lstText)
+        Assert.Contains(gstrVER, lstText)
+        Assert.Contains("本店", lstText)
+        Assert.Contains("01/01", lstText)
+        Assert.Contains("(木)", lstText)
+        Assert.Contains("税込売上", lstText)
+        Assert.Contains("現金", lstText)
+        Assert.Contains("310", lstText)
+        Assert.StartsWith("印字日時 : ", lstText(1))
+        Assert.Equal("1/1", fncPageNo(objDoc.Pages(0)))
+        ' Alternate rows are shaded.
+        Assert.Equal(15, objDoc.Pages(0).Items.Where(Function(x) x.Kind = 1).Count)
+        lstText = fncTexts(objDoc.Pages(2))
+        Assert.Contains("店舗合計", lstText)
+        Assert.DoesNotContain("99999", lstText)
+        Assert.Contains("930", lstText)
+    End Sub
+
+    ''' <summary>Counts the pages of a print job without a real printer.</summary>
+    Private Class TestPrintController
+        Inherits System.Drawing.Printing.PrintController
+        Public mintPages As Integer
+        Private mobjBmp As New Bitmap(100, 100)
+        Public Overrides Function OnStartPage(ByVal document As System.Drawing.Printing.PrintDocument, ByVal e As System.Drawing.Printing.PrintPageEventArgs) As Graphics
+            mintPages += 1
+            Return Graphics.FromImage(mobjBmp)
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub ShiftF5_SavesThePrinter_F6_PrintsToIt()
+        subMasters()
+        subIniWrite("プリンター", "INIPRN")
+        Dim objCtl As New TestPrintController
+        DataDynamics.ActiveReports.Document.PrintController = objCtl
+        Try
+            subRunProgram(Sub(frm)
+                              subMain(frm)
+                              ' Without a definition printer the settings' printer is used.
+                              Assert.Equal("INIPRN", fncRptPrint(2).mobjRpt.Document.PrinterName)
+                              Assert.Equal(3, objCtl.mintPages)
+
+                              Dim tmr As New Timer With {.Interval = 200, .Enabled = True}
+                              AddHandler tmr.Tick, Sub()
+                                                       For Each frmOpen As Form In Application.OpenForms
+                                                           If TypeOf frmOpen Is FrmMT2163_設定 Then
+                                                               tmr.Stop()
+                                                               With CType(frmOpen, FrmMT2163_設定)
+                                                                   .lstPrinter.Items.Add("TESTPRN")
+                                                                   .lstPrinter.SelectedItem = "TESTPRN"
+                                                                   .btnOK.PerformClick()
+                                                               End With
+                                                               Exit For
+                                                           End If
+                                                       Next
+                                                   End Sub
+                              frm.subFkey_Out(17)
+                              Assert.Equal("TESTPRN", gstrPrinterNm)
+                              Assert.Equal("TESTPRN", fncRptPrint(2).mobjRpt.Document.PrinterName)
+                          End Sub)
+        Finally
+            DataDynamics.ActiveReports.Document.PrintController = Nothing
+        End Try
+        Dim strDef As String = IO.File.ReadAllText(str画面定義File, Shift_JIS)
+        Assert.Contains("<Xmlプリンター>TESTPRN</Xmlプリンター>", strDef)
+        Assert.Contains("<Xml帳票ヘッダーB>Dummy,日付,", strDef)
+    End Sub
+
+    <Fact>
+    Public Sub F7_Pdf_HoldsEveryPage()
+        subMasters()
+        subIniWrite()
+        Dim strPdf As String = IO.Path.Combine(IO.Path.GetTempPath(), "mt2163-report-test.PDF")
+        If IO.File.Exists(strPdf) Then IO.File.Delete(strPdf)
+        subRunProgram(Sub(frm)
+                          subMain(frm)
+                          gobjCommDB.mstrCSV_Write_File_Name = strPdf
+                          fncRptPrint(3)
+                      End Sub)
+        Using objPdf As PdfSharp.Pdf.PdfDocument = PdfSharp.Pdf.IO.PdfReader.Open(strPdf, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
+            Assert.Equal(3, objPdf.PageCount)
+            Assert.Equal(11.69, objPdf.Pages(0).Width.Inch, 1)
+        End Using
+        IO.File.Delete(strPdf)
+    End Sub
+
+    <Fact>
+    Public Sub Groups_Sums_HiddenTenders_Conditions_PageNumbers()
+        subMasters()
+        subIniWrite()
+        subRunProgram(Sub(frm)
+                          ' 40 days: each store takes two pages.
+                          subMain(frm, 40)
+                          Dim objRpt As New RptMT2163_Out
+                          objRpt.Run()
+                          Dim objDoc As DataDynamics.ActiveReports.Document = objRpt.Document
+                          Assert.Equal(6, objDoc.Pages.Count)
+                          Assert.Equal({"1/2", "2/2", "1/2", "2/2", "1/2", "2/2"}, objDoc.Pages.Select(Function(p) fncPageNo(p)).ToArray())
+                          Dim lstText As List(Of String) = fncTexts(objDoc.Pages(1))
+                          ' Footer sums on the group's last page, the page header and the captions repeated.
+                          Assert.Contains("400", lstText)
+                          Assert.Contains("40,000", lstText)
+                          Assert.Contains("28,000", lstText)
+                          Assert.Contains("120", lstText)
+                          Assert.Contains("加算Ｐ:", lstText)
+                          Assert.Contains("現金", lstText)
+                          ' Tenders 4 and 5 have no name: blank caption, column hidden.
+                          Assert.DoesNotContain("55,555", lstText)
+                          Assert.DoesNotContain("2,222,200", lstText)
+                          ' Store range with its end (TOFLAG 1).
+                          Assert.Contains("店舗コード:", lstText)
+                          Assert.Contains("～", lstText)
+                          Assert.Contains("基準年月:", lstText)
+
+                          ' TotalPage 1: one number over the whole report; store range without its
+                          ' end; free selection (11) prints 自由選択.
+                          gintIniTotalPage = 1
+                          frm.gudt項目Data(1).mintToTxtFlag = 0
+                          objRpt = New RptMT2163_Out
+                          objRpt.Run()
+                          Assert.Equal({"1", "2", "3", "4", "5", "6"}, objRpt.Document.Pages.Select(Function(p) fncPageNo(p)).ToArray())
+                          Assert.DoesNotContain("～", fncTexts(objRpt.Document.Pages(0)))
+                          frm.gudt項目Data(1).mintFlag = 11
+                          objRpt = New RptMT2163_Out
+                          objRpt.Run()
+                          Assert.Contains("自由選択", fncTexts(objRpt.Document.Pages(0)))
+                      End Sub)
+    End Sub
+
+End Class
