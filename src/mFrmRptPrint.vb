@@ -24,7 +24,9 @@ Public Class mFrmRptPrint
             Case 1
                 '画面表示
                 Me.Text = gstrPGMID & Replace(Replace(gHeaderTitle, "　", ""), " ", "")
-                Me.WindowState = FormWindowState.Maximized
+                Me.StartPosition = FormStartPosition.Manual
+                Me.Bounds = Screen.PrimaryScreen.WorkingArea
+                Me.KeyPreview = True
                 Viewer1.Dock = DockStyle.Fill
                 Me.Controls.Add(Viewer1)
                 Viewer1.Document = mobjRpt.Document
@@ -47,6 +49,11 @@ Public Class mFrmRptPrint
 
         End Select
 
+    End Sub
+
+    Private Sub mFrmRptPrint_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
+        ' 表示画面は Esc で閉じる
+        If e.KeyCode = Keys.Escape Then Me.Close()
     End Sub
 #End Region
 

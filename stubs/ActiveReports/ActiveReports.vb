@@ -362,26 +362,29 @@ Namespace DataDynamics.ActiveReports
         ''' <summary>The printer that Print was given ("" = the default printer).</summary>
         Public PrinterName As String = ""
 
-        ''' <summary>The one drawing routine: draws objPage on g in inches from g's origin.</summary>
+        ''' <summary>The one drawing routine: draws objPage on g from g's origin, at g's resolution.</summary>
         Public Shared Sub DrawPage(ByVal g As Graphics, ByVal objPage As Page)
-            g.PageUnit = GraphicsUnit.Inch
+            g.PageUnit = GraphicsUnit.Pixel
             g.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
+            Dim sngX As Single = g.DpiX
+            Dim sngY As Single = g.DpiY
             For Each objItem As PageItem In objPage.Items
                 With objItem
+                    Dim objRect As New RectangleF(.Rect.X * sngX, .Rect.Y * sngY, .Rect.Width * sngX, .Rect.Height * sngY)
                     Select Case .Kind
                         Case 1
                             Using objBrush As New SolidBrush(.Color)
-                                g.FillRectangle(objBrush, .Rect)
+                                g.FillRectangle(objBrush, objRect)
                             End Using
                         Case 2
-                            Using objPen As New Pen(Color.Black, 0.01F)
-                                g.DrawLine(objPen, .Rect.Left, .Rect.Top, .Rect.Right, .Rect.Bottom)
+                            Using objPen As New Pen(Color.Black, sngY / 100)
+                                g.DrawLine(objPen, objRect.Left, objRect.Top, objRect.Right, objRect.Bottom)
                             End Using
                         Case Else
-                            Using objFont As New Font("IPAGothic", .Size / 72.0F, If(.Bold, FontStyle.Bold, FontStyle.Regular), GraphicsUnit.World), objFormat As New StringFormat(StringFormatFlags.NoWrap)
+                            Using objFont As New Font("IPAGothic", .Size * sngY / 72, If(.Bold, FontStyle.Bold, FontStyle.Regular), GraphicsUnit.Pixel), objFormat As New StringFormat(StringFormatFlags.NoWrap)
                                 objFormat.LineAlignment = StringAlignment.Center
                                 objFormat.Alignment = If(.Align = "R", StringAlignment.Far, If(.Align = "C", StringAlignment.Center, StringAlignment.Near))
-                                g.DrawString(.Text, objFont, Brushes.Black, .Rect, objFormat)
+                                g.DrawString(.Text, objFont, Brushes.Black, objRect, objFormat)
                             End Using
                     End Select
                 End With

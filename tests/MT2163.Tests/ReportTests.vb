@@ -131,21 +131,36 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub F7_Pdf_HoldsEveryPage()
+    Public Sub F7_Pdf_SaveDialogInThePdfFolder_PdfHoldsEveryPage_CancelWritesNothing()
         subMasters()
-        subIniWrite()
-        Dim strPdf As String = IO.Path.Combine(IO.Path.GetTempPath(), "mt2163-report-test.PDF")
-        If IO.File.Exists(strPdf) Then IO.File.Delete(strPdf)
+        subSql("INSERT INTO T_POSTOTAL (KAISYA, TENPO, HIZUKE, REGI, SYUBETU, KSUU, URKEI) VALUES (1, 1, 20260105, 1, 1, 5, 1000), (1, 2, 20260106, 1, 1, 7, 2000)")
+        Dim strDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "mt2163-report-pdf")
+        If IO.Directory.Exists(strDir) Then IO.Directory.Delete(strDir, True)
+        IO.Directory.CreateDirectory(strDir)
+        subIniWrite("PDF_PATH", strDir)
+        Dim strMsg As String = ""
         subRunProgram(Sub(frm)
-                          subMain(frm)
-                          gobjCommDB.mstrCSV_Write_File_Name = strPdf
-                          fncRptPrint(3)
+                          frm.txt年月From.Text = "2026/01"
+                          frm.txt日付From.Text = "2026/01/01"
+                          frm.txt店舗From.Text = "1"
+                          frm.txt店舗To.Text = "2"
+                          frm.chk1_1.Checked = True
+                          frm.chk1_2.Checked = True
+                          subSaveDialogAnswer("")
+                          frm.subFkey_Out(7)
+                          Assert.Equal("日別店舗月間会計表_MT2163.PDF", gstrSaveDialogProposed)
+                          IO.File.Move(IO.Path.Combine(strDir, gstrSaveDialogProposed), IO.Path.Combine(strDir, "1.PDF"))
+                          subSaveDialogAnswer(Nothing)
+                          frm.subFkey_Out(7)
+                          strMsg = frm.CntFP.mcntFPstrMsg
                       End Sub)
-        Using objPdf As PdfSharp.Pdf.PdfDocument = PdfSharp.Pdf.IO.PdfReader.Open(strPdf, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
+        Assert.Equal("ファイルは書き出しませんでした。", strMsg)
+        Assert.Equal({IO.Path.Combine(strDir, "1.PDF")}, IO.Directory.GetFiles(strDir))
+        Using objPdf As PdfSharp.Pdf.PdfDocument = PdfSharp.Pdf.IO.PdfReader.Open(IO.Path.Combine(strDir, "1.PDF"), PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
             Assert.Equal(3, objPdf.PageCount)
             Assert.Equal(11.69, objPdf.Pages(0).Width.Inch, 1)
         End Using
-        IO.File.Delete(strPdf)
+        IO.Directory.Delete(strDir, True)
     End Sub
 
     <Fact>
