@@ -55,6 +55,7 @@ Public Class mFrmRptPrint
         ' 表示画面は Esc で閉じる
         If e.KeyCode = Keys.Escape Then Me.Close()
     End Sub
+
 #End Region
 
 End Class

@@ -405,8 +405,14 @@ Namespace DataDynamics.ActiveReports
                 objDoc.DocumentName = "MT2163"
                 objDoc.DefaultPageSettings.PaperSize = New System.Drawing.Printing.PaperSize("A4", 827, 1169)
                 objDoc.DefaultPageSettings.Landscape = PageWidth > PageHeight
+                ' The page goes to the printer as an image: Mono's printer graphics misplace text.
                 AddHandler objDoc.PrintPage, Sub(sender, e)
-                                                 DrawPage(e.Graphics, Pages(intPage))
+                                                 Using objBmp As Bitmap = PageImage(Pages(intPage), 200)
+                                                     With e.Graphics
+                                                         .PageUnit = GraphicsUnit.Pixel
+                                                         .DrawImage(objBmp, -e.PageSettings.HardMarginX * .DpiX / 100, -e.PageSettings.HardMarginY * .DpiY / 100, PageWidth * .DpiX, PageHeight * .DpiY)
+                                                     End With
+                                                 End Using
                                                  intPage += 1
                                                  e.HasMorePages = intPage < Pages.Count
                                              End Sub
@@ -414,17 +420,22 @@ Namespace DataDynamics.ActiveReports
             End Using
         End Sub
 
+        ''' <summary>A page as an image at intDpi, drawn by DrawPage (for the printer and PDF).</summary>
+        Public Function PageImage(ByVal objPage As Page, ByVal intDpi As Integer) As Bitmap
+            Dim objBmp As New Bitmap(CInt(PageWidth * intDpi), CInt(PageHeight * intDpi), Imaging.PixelFormat.Format24bppRgb)
+            objBmp.SetResolution(intDpi, intDpi)
+            Using g As Graphics = Graphics.FromImage(objBmp)
+                g.Clear(Color.White)
+                DrawPage(g, objPage)
+            End Using
+            Return objBmp
+        End Function
+
         ''' <summary>Writes the pages to strFile as a PDF, one 150 dpi image per page.</summary>
         Public Sub ExportPdf(ByVal strFile As String)
-            Const intDpi As Integer = 150
             Using objPdf As New PdfSharp.Pdf.PdfDocument
                 For Each objPage As Page In Pages
-                    Using objBmp As New Bitmap(CInt(PageWidth * intDpi), CInt(PageHeight * intDpi), Imaging.PixelFormat.Format24bppRgb), objStream As New IO.MemoryStream
-                        objBmp.SetResolution(intDpi, intDpi)
-                        Using g As Graphics = Graphics.FromImage(objBmp)
-                            g.Clear(Color.White)
-                            DrawPage(g, objPage)
-                        End Using
+                    Using objBmp As Bitmap = PageImage(objPage, 150), objStream As New IO.MemoryStream
                         objBmp.Save(objStream, Imaging.ImageFormat.Png)
                         objStream.Position = 0
                         Dim objPdfPage As PdfSharp.Pdf.PdfPage = objPdf.AddPage()
