@@ -111,7 +111,6 @@ Namespace DataDynamics.ActiveReports
         ''' one, on a new page when the header has NewPage.
         ''' </summary>
         Public Sub Run()
-            Dim objPH As Section = fncSection(GetType(PageHeader))
             Dim objGH As Section = fncSection(GetType(GroupHeader))
             Dim objDT As Section = fncSection(GetType(Detail))
             Dim objGF As Section = fncSection(GetType(GroupFooter))
@@ -357,7 +356,7 @@ Namespace DataDynamics.ActiveReports
         Public ReadOnly Bookmarks As New Dictionary(Of String, Integer)
         Public PageWidth As Single = 8.27F
         Public PageHeight As Single = 11.69F
-        ''' <summary>When set (tests), Print sends the pages through this controller and needs no printer.</summary>
+        ''' <summary>When set (tests), Print sends the pages through this controller alone: no printer needed.</summary>
         Public Shared PrintController As System.Drawing.Printing.PrintController
         ''' <summary>The printer that Print was given ("" = the default printer).</summary>
         Public PrinterName As String = ""
@@ -396,27 +395,43 @@ Namespace DataDynamics.ActiveReports
             Dim intPage As Integer = 0
             PrinterName = strPrinter
             Using objDoc As New System.Drawing.Printing.PrintDocument
+                objDoc.DocumentName = "MT2163"
                 If PrintController IsNot Nothing Then
-                    objDoc.PrintController = PrintController
-                ElseIf strPrinter <> "" Then
+                    ' Tests: the pages go through the controller alone, since Mono's PrintDocument
+                    ' wants an installed printer.
+                    Dim objArgs As New System.Drawing.Printing.PrintEventArgs
+                    PrintController.OnStartPrint(objDoc, objArgs)
+                    For Each objPage As Page In Pages
+                        Dim objPageArgs As New System.Drawing.Printing.PrintPageEventArgs(Nothing, Rectangle.Empty, Rectangle.Empty, Nothing)
+                        subPrintPage(PrintController.OnStartPage(objDoc, objPageArgs), objPage, 0, 0)
+                        PrintController.OnEndPage(objDoc, objPageArgs)
+                    Next
+                    PrintController.OnEndPrint(objDoc, objArgs)
+                    Exit Sub
+                End If
+                If strPrinter <> "" Then
                     If Not System.Drawing.Printing.PrinterSettings.InstalledPrinters.Cast(Of String)().Contains(strPrinter) Then Throw New ArgumentException("プリンター「" & strPrinter & "」がありません。")
                     objDoc.PrinterSettings.PrinterName = strPrinter
                 End If
-                objDoc.DocumentName = "MT2163"
                 objDoc.DefaultPageSettings.PaperSize = New System.Drawing.Printing.PaperSize("A4", 827, 1169)
                 objDoc.DefaultPageSettings.Landscape = PageWidth > PageHeight
-                ' The page goes to the printer as an image: Mono's printer graphics misplace text.
                 AddHandler objDoc.PrintPage, Sub(sender, e)
-                                                 Using objBmp As Bitmap = PageImage(Pages(intPage), 200)
-                                                     With e.Graphics
-                                                         .PageUnit = GraphicsUnit.Pixel
-                                                         .DrawImage(objBmp, -e.PageSettings.HardMarginX * .DpiX / 100, -e.PageSettings.HardMarginY * .DpiY / 100, PageWidth * .DpiX, PageHeight * .DpiY)
-                                                     End With
-                                                 End Using
+                                                 subPrintPage(e.Graphics, Pages(intPage), e.PageSettings.HardMarginX, e.PageSettings.HardMarginY)
                                                  intPage += 1
                                                  e.HasMorePages = intPage < Pages.Count
                                              End Sub
                 If Pages.Count > 0 Then objDoc.Print()
+            End Using
+        End Sub
+
+        ''' <summary>
+        ''' Puts one page on a printer page as an image (Mono's printer graphics misplace text), from
+        ''' the paper's corner: the hard margins are in hundredths of an inch.
+        ''' </summary>
+        Private Sub subPrintPage(ByVal g As Graphics, ByVal objPage As Page, ByVal sngHardX As Single, ByVal sngHardY As Single)
+            Using objBmp As Bitmap = PageImage(objPage, 200)
+                g.PageUnit = GraphicsUnit.Pixel
+                g.DrawImage(objBmp, -sngHardX * g.DpiX / 100, -sngHardY * g.DpiY / 100, PageWidth * g.DpiX, PageHeight * g.DpiY)
             End Using
         End Sub
 
@@ -455,7 +470,7 @@ Namespace DataDynamics.ActiveReports
     Public Class Viewer
         Inherits UserControl
         Private mobjDoc As Document
-        Public PageIndex As Integer
+        Private PageIndex As Integer
         Private WithEvents btnPrev As New Button With {.Text = "◀", .Width = 40}
         Private WithEvents btnNext As New Button With {.Text = "▶", .Width = 40}
         Private lblPage As New System.Windows.Forms.Label With {.AutoSize = True, .Padding = New Padding(6)}
