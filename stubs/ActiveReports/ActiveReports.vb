@@ -414,7 +414,6 @@ Namespace DataDynamics.ActiveReports
                     objDoc.PrinterSettings.PrinterName = strPrinter
                 End If
                 objDoc.DefaultPageSettings.PaperSize = New System.Drawing.Printing.PaperSize("A4", 827, 1169)
-                objDoc.DefaultPageSettings.Landscape = PageWidth > PageHeight
                 AddHandler objDoc.PrintPage, Sub(sender, e)
                                                  subPrintPage(e.Graphics, Pages(intPage), e.PageSettings.HardMarginX, e.PageSettings.HardMarginY)
                                                  intPage += 1
@@ -425,22 +424,31 @@ Namespace DataDynamics.ActiveReports
         End Sub
 
         ''' <summary>
-        ''' Puts one page on a printer page as an image (Mono's printer graphics misplace text), from
-        ''' the paper's corner: the hard margins are in hundredths of an inch.
+        ''' Puts one page on a portrait printer page as an image, a landscape page turned a quarter
+        ''' to the left (Mono's printer graphics misplace text and keep landscape on page 1 only),
+        ''' from the paper's corner: the hard margins are in hundredths of an inch.
         ''' </summary>
         Private Sub subPrintPage(ByVal g As Graphics, ByVal objPage As Page, ByVal sngHardX As Single, ByVal sngHardY As Single)
-            Using objBmp As Bitmap = PageImage(objPage, 200)
+            Using objBmp As Bitmap = PageImage(objPage, 200, True)
                 g.PageUnit = GraphicsUnit.Pixel
-                g.DrawImage(objBmp, -sngHardX * g.DpiX / 100, -sngHardY * g.DpiY / 100, PageWidth * g.DpiX, PageHeight * g.DpiY)
+                g.DrawImage(objBmp, -sngHardX * g.DpiX / 100, -sngHardY * g.DpiY / 100, Math.Min(PageWidth, PageHeight) * g.DpiX, Math.Max(PageWidth, PageHeight) * g.DpiY)
             End Using
         End Sub
 
-        ''' <summary>A page as an image at intDpi, drawn by DrawPage (for the printer and PDF).</summary>
-        Public Function PageImage(ByVal objPage As Page, ByVal intDpi As Integer) As Bitmap
-            Dim objBmp As New Bitmap(CInt(PageWidth * intDpi), CInt(PageHeight * intDpi), Imaging.PixelFormat.Format24bppRgb)
+        ''' <summary>
+        ''' A page as an image at intDpi, drawn by DrawPage (for the printer and PDF); blnPortrait
+        ''' turns a landscape page a quarter to the left onto a portrait image.
+        ''' </summary>
+        Public Function PageImage(ByVal objPage As Page, ByVal intDpi As Integer, Optional ByVal blnPortrait As Boolean = False) As Bitmap
+            Dim blnTurn As Boolean = blnPortrait AndAlso PageWidth > PageHeight
+            Dim objBmp As New Bitmap(CInt(If(blnTurn, PageHeight, PageWidth) * intDpi), CInt(If(blnTurn, PageWidth, PageHeight) * intDpi), Imaging.PixelFormat.Format24bppRgb)
             objBmp.SetResolution(intDpi, intDpi)
             Using g As Graphics = Graphics.FromImage(objBmp)
                 g.Clear(Color.White)
+                If blnTurn Then
+                    g.TranslateTransform(0, objBmp.Height)
+                    g.RotateTransform(-90)
+                End If
                 DrawPage(g, objPage)
             End Using
             Return objBmp
