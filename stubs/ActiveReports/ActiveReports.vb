@@ -439,7 +439,7 @@ Namespace DataDynamics.ActiveReports
         ''' A page as an image at intDpi, drawn by DrawPage (for the printer and PDF); blnPortrait
         ''' turns a landscape page a quarter to the left onto a portrait image.
         ''' </summary>
-        Public Function PageImage(ByVal objPage As Page, ByVal intDpi As Integer, Optional ByVal blnPortrait As Boolean = False) As Bitmap
+        Private Function PageImage(ByVal objPage As Page, ByVal intDpi As Integer, Optional ByVal blnPortrait As Boolean = False) As Bitmap
             Dim blnTurn As Boolean = blnPortrait AndAlso PageWidth > PageHeight
             Dim objBmp As New Bitmap(CInt(If(blnTurn, PageHeight, PageWidth) * intDpi), CInt(If(blnTurn, PageWidth, PageHeight) * intDpi), Imaging.PixelFormat.Format24bppRgb)
             objBmp.SetResolution(intDpi, intDpi)
