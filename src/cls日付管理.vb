@@ -11,15 +11,15 @@ Public Class cls日付管理
     Public mintEnd月日付 As Integer
 
     ''' <summary>
-    ''' mintStartDate を含む会計月を mintStart月日付～mintEnd月日付 へ。締日が 0 か月末を越える時は暦月、
-    ''' それ以外は前月締日の翌日～当月締日（締日を過ぎた日付は翌月分）。
+    ''' mintStartDate を含む会計月を mintStart月日付～mintEnd月日付 へ。締日が 0 の時は暦月、
+    ''' それ以外は前月締日の翌日～当月締日（月末を越える締日は月末、締日を過ぎた日付は翌月分）。
     ''' </summary>
     Public Function Fnc年月範囲取得() As Boolean
 
         Dim dtbDate As Date = DateSerial(mintStartDate \ 10000, (mintStartDate \ 100) Mod 100, mintStartDate Mod 100)
         Dim dtb月 As Date = DateSerial(dtbDate.Year, dtbDate.Month, 1)
 
-        If mint締日 = 0 Or mint締日 > Date.DaysInMonth(dtb月.Year, dtb月.Month) Then
+        If mint締日 = 0 Then
             mintStart月日付 = CInt(Format(dtb月, "yyyyMMdd"))
             mintEnd月日付 = CInt(Format(dtb月.AddMonths(1).AddDays(-1), "yyyyMMdd"))
         Else

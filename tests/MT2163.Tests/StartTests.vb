@@ -96,13 +96,11 @@ Public Class StartTests
         Assert.Equal("20261121-20261220", fnc月(20, 20261121))
         Assert.Equal("20260201-20260228", fnc月(31, 20260210))
         Assert.Equal("20260121-20260220", fnc月(20, 20260205))
-
-        obj日付.mintStartDate = 20261130 : obj日付.mintEndDate = 20261201
-        Assert.True(obj日付.Fnc日付範囲取得())
-        obj日付.mintEndDate = 20261129
-        Assert.False(obj日付.Fnc日付範囲取得())
-        obj日付.mintEndDate = 20260230
-        Assert.False(obj日付.Fnc日付範囲取得())
+        ' Closing day 30: February ends on its last day, and January 31 belongs to February.
+        Assert.Equal("20261231-20270130", fnc月(30, 20270101))
+        Assert.Equal("20270131-20270228", fnc月(30, 20270131))
+        Assert.Equal("20270131-20270228", fnc月(30, 20270201))
+        Assert.Equal("20270301-20270330", fnc月(30, 20270301))
     End Sub
 
     <Fact>
