@@ -16,6 +16,12 @@ as_pg "$PGBIN/pg_ctl" -D "$DATA/db" -o "-p $PORT -k $DATA -c listen_addresses=lo
 trap 'as_pg "$PGBIN/pg_ctl" -D "$DATA/db" -m immediate stop >/dev/null; rm -rf "$DATA"' EXIT
 psql -q -h localhost -p "$PORT" -U postgres -c "CREATE ROLE mt2163 LOGIN PASSWORD 'mt2163'" -c "CREATE DATABASE mt2163 OWNER mt2163"
 psql -q -v ON_ERROR_STOP=1 -h localhost -p "$PORT" -U mt2163 -d mt2163 -f src/schema.sql >/dev/null
+# The printer stand-in for F6: a CUPS queue that writes to a file, made before the tests start
+# since Mono reads the printer list once.
+grep -q '^FileDevice Yes' /etc/cups/cups-files.conf || echo "FileDevice Yes" >> /etc/cups/cups-files.conf
+lpstat -r | grep -q "is running" || cupsd
+mkdir -p /tmp/mt2163-print && chmod 777 /tmp/mt2163-print
+lpadmin -p MT2163PRN -E -v file:///tmp/mt2163-print/MT2163PRN.out -m drv:///sample.drv/generic.ppd 2>/dev/null
 export MT2163_TEST_DB="Host=localhost;Port=$PORT;Database=mt2163;Username=mt2163;Password=mt2163"
 export LANG=ja_JP.UTF-8 MONO_IOMAP=all DOTNET_CLI_UI_LANGUAGE=en
 # fd 9 (the lock) is closed for the test processes, so a killed run frees the lock.

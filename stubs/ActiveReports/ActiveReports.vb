@@ -2,9 +2,10 @@
 ' Written from the calls of MT2163 (RptMT2163_Out, mFrmRptPrint); it is not the real library.
 ' It reads a compact XML layout (sections and controls, sizes in inches), runs the report
 ' (DataInitialize, FetchData until EOF, Format raised before each section is drawn with its bound
-' values set), lays the sections out on pages (group break on the group header's DataField, group
-' footer sums, page numbers) and draws the pages with one routine for the viewer, the printer
-' (PrintDocument) and PDF (PDFsharp, a page image per page).
+' values set, but not for a group header repeated on a new page), lays the sections out on pages
+' (group break on the group header's DataField, group footer sums, page numbers) and draws the
+' pages with one routine for the viewer, the printer (PrintDocument) and PDF (PDFsharp, a page
+' image per page).
 Namespace DataDynamics.ActiveReports
 
     Public Enum SummaryRunning
@@ -356,10 +357,6 @@ Namespace DataDynamics.ActiveReports
         Public ReadOnly Bookmarks As New Dictionary(Of String, Integer)
         Public PageWidth As Single = 8.27F
         Public PageHeight As Single = 11.69F
-        ''' <summary>When set (tests), Print sends the pages through this controller alone: no printer needed.</summary>
-        Public Shared PrintController As System.Drawing.Printing.PrintController
-        ''' <summary>The printer that Print was given ("" = the default printer).</summary>
-        Public PrinterName As String = ""
 
         ''' <summary>The one drawing routine: draws objPage on g from g's origin, at g's resolution.</summary>
         Public Shared Sub DrawPage(ByVal g As Graphics, ByVal objPage As Page)
@@ -393,22 +390,8 @@ Namespace DataDynamics.ActiveReports
         ''' <summary>Prints every page to strPrinter ("" = the default printer).</summary>
         Public Sub Print(ByVal strPrinter As String)
             Dim intPage As Integer = 0
-            PrinterName = strPrinter
             Using objDoc As New System.Drawing.Printing.PrintDocument
                 objDoc.DocumentName = "MT2163"
-                If PrintController IsNot Nothing Then
-                    ' Tests: the pages go through the controller alone, since Mono's PrintDocument
-                    ' wants an installed printer.
-                    Dim objArgs As New System.Drawing.Printing.PrintEventArgs
-                    PrintController.OnStartPrint(objDoc, objArgs)
-                    For Each objPage As Page In Pages
-                        Dim objPageArgs As New System.Drawing.Printing.PrintPageEventArgs(Nothing, Rectangle.Empty, Rectangle.Empty, Nothing)
-                        subPrintPage(PrintController.OnStartPage(objDoc, objPageArgs), objPage, 0, 0)
-                        PrintController.OnEndPage(objDoc, objPageArgs)
-                    Next
-                    PrintController.OnEndPrint(objDoc, objArgs)
-                    Exit Sub
-                End If
                 If strPrinter <> "" Then
                     If Not System.Drawing.Printing.PrinterSettings.InstalledPrinters.Cast(Of String)().Contains(strPrinter) Then Throw New ArgumentException("プリンター「" & strPrinter & "」がありません。")
                     objDoc.PrinterSettings.PrinterName = strPrinter
@@ -493,10 +476,7 @@ Namespace DataDynamics.ActiveReports
             Controls.AddRange(New Control() {pnlScroll, lstMark, pnlBar})
         End Sub
 
-        Public Property Document As Document
-            Get
-                Return mobjDoc
-            End Get
+        Public WriteOnly Property Document As Document
             Set(ByVal value As Document)
                 mobjDoc = value
                 lstMark.Items.Clear()

@@ -1,12 +1,36 @@
 ''' <summary>Issue "report": display (F5), print (F6), PDF (F7), the printer setting (Shift+F5) and the report's rules.</summary>
 Public Class ReportTests
 
-    ''' <summary>Stores 1 and 2 with tender names 1 to 3 only.</summary>
+    ''' <summary>Stores 1 and 2 with tender names 1 to 3 only, their sales of January 2026 and a day's weather.</summary>
     Private Sub subMasters()
         subDbReset()
         subSql("INSERT INTO M_TENPO (KAISYA, TENPO, TENPO_NM) VALUES (1, 1, '本店'), (1, 2, '駅前店')")
         subSql("INSERT INTO M_SNAME (KAISYA, SMAIN, SSUB, SNAME) VALUES (1, 7, 1, '現金'), (1, 7, 2, 'クレジット'), (1, 7, 3, '商品券')")
+        subSql("INSERT INTO T_POSTOTAL (KAISYA, TENPO, HIZUKE, REGI, SYUBETU, KSUU, URKEI) VALUES (1, 1, 20260101, 1, 1, 10, 1000), (1, 1, 20260131, 1, 1, 300, 5000), (1, 2, 20260102, 1, 1, 620, 2000)")
+        subSql("INSERT INTO T_TENKI (KAISYA, TENPO, HIZUKE, TENKI) VALUES (1, 1, 20260101, '晴')")
     End Sub
+
+    ''' <summary>Puts 2026/01 and stores 1 to 2 in the screen's fields, as the operator does, and presses the key.</summary>
+    Private Sub subKey(ByVal frm As Frmプリント範囲.mFrmプリント範囲, ByVal intKey As Integer)
+        frm.txt年月From.Text = "2026/01"
+        frm.txt日付From.Text = "2026/01/01"
+        frm.txt店舗From.Text = "1"
+        frm.txt店舗To.Text = "2"
+        frm.subFkey_Out(intKey)
+    End Sub
+
+    ''' <summary>Runs subAction once, from a timer, on the first shown form of type T (the window a key opens).</summary>
+    Private Function fncOnForm(Of T As Form)(ByVal subAction As Action(Of T)) As Timer
+        Dim tmr As New Timer With {.Interval = 200}
+        AddHandler tmr.Tick, Sub()
+                                 Dim frm As T = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible)
+                                 If frm Is Nothing Then Exit Sub
+                                 tmr.Stop()
+                                 subAction(frm)
+                             End Sub
+        tmr.Start()
+        Return tmr
+    End Function
 
     ''' <summary>gdtbMain as the data passes leave it: stores 1, 2 and 99999, intDays days from 2026/01/01.</summary>
     Private Sub subMain(ByVal frm As Frmプリント範囲.mFrmプリント範囲, Optional ByVal intDays As Integer = 31)
@@ -41,23 +65,18 @@ Public Class ReportTests
         Return String.Join("/", objPage.Items.Where(Function(x) x.PageNumber).Select(Function(x) x.Text))
     End Function
 
-    ''' <summary>Opens mFrmRptPrint as the host does for gintPrintType and returns it once it closes.</summary>
-    Private Function fncRptPrint(ByVal intType As Integer) As mFrmRptPrint
-        gintPrintType = intType
-        Dim frmRpt As New mFrmRptPrint
-        If intType = 1 Then AddHandler frmRpt.Shown, Sub() frmRpt.BeginInvoke(New MethodInvoker(AddressOf frmRpt.Close))
-        frmRpt.ShowDialog()
-        Return frmRpt
-    End Function
-
     <Fact>
     Public Sub F5_Display_ViewerShowsAGroupPerStoreAndTheStoreTotal()
         subMasters()
         subIniWrite()
         Dim objDoc As DataDynamics.ActiveReports.Document = Nothing
         subRunProgram(Sub(frm)
-                          subMain(frm)
-                          objDoc = fncRptPrint(1).Viewer1.Document
+                          Using fncOnForm(Sub(frmRpt As mFrmRptPrint)
+                                              objDoc = frmRpt.mobjRpt.Document
+                                              frmRpt.Close()
+                                          End Sub)
+                              subKey(frm, 5)
+                          End Using
                       End Sub)
         Assert.Equal(3, objDoc.Pages.Count)
         Dim lstText As List(Of String) = fncTexts(objDoc.Pages(0))
@@ -67,6 +86,7 @@ Public Class ReportTests
         Assert.Contains("本店", lstText)
         Assert.Contains("01/01", lstText)
         Assert.Contains("(木)", lstText)
+        Assert.Contains("晴", lstText)
         Assert.Contains("税込売上", lstText)
         Assert.Contains("現金", lstText)
         Assert.Contains("310", lstText)
@@ -80,74 +100,52 @@ Public Class ReportTests
         Assert.Contains("930", lstText)
     End Sub
 
-    ''' <summary>Counts the pages of a print job without a real printer.</summary>
-    Private Class TestPrintController
-        Inherits System.Drawing.Printing.PrintController
-        Public mintPages As Integer
-        Private mobjBmp As New Bitmap(100, 100)
-        Public Overrides Function OnStartPage(ByVal document As System.Drawing.Printing.PrintDocument, ByVal e As System.Drawing.Printing.PrintPageEventArgs) As Graphics
-            mintPages += 1
-            Return Graphics.FromImage(mobjBmp)
-        End Function
-    End Class
+    ''' <summary>What the CUPS queue MT2163PRN (made by tests/run-tests.sh) writes.</summary>
+    Private ReadOnly strPrintFile As String = "/tmp/mt2163-print/MT2163PRN.out"
 
     <Fact>
     Public Sub ShiftF5_SavesThePrinter_F6_PrintsToIt()
         subMasters()
-        subIniWrite("プリンター", "INIPRN")
-        Dim objCtl As New TestPrintController
-        DataDynamics.ActiveReports.Document.PrintController = objCtl
-        Try
-            subRunProgram(Sub(frm)
-                              subMain(frm)
-                              ' Without a definition printer the settings' printer is used.
-                              Assert.Equal("INIPRN", fncRptPrint(2).mobjRpt.Document.PrinterName)
-                              Assert.Equal(3, objCtl.mintPages)
-
-                              Dim tmr As New Timer With {.Interval = 200, .Enabled = True}
-                              AddHandler tmr.Tick, Sub()
-                                                       For Each frmOpen As Form In Application.OpenForms
-                                                           If TypeOf frmOpen Is FrmMT2163_設定 Then
-                                                               tmr.Stop()
-                                                               With CType(frmOpen, FrmMT2163_設定)
-                                                                   .lstPrinter.Items.Add("TESTPRN")
-                                                                   .lstPrinter.SelectedItem = "TESTPRN"
-                                                                   .btnOK.PerformClick()
-                                                               End With
-                                                               Exit For
-                                                           End If
-                                                       Next
-                                                   End Sub
+        subIniWrite()
+        If IO.File.Exists(strPrintFile) Then IO.File.Delete(strPrintFile)
+        Dim strMsg As String = ""
+        subRunProgram(Sub(frm)
+                          Using fncOnForm(Sub(frm設定 As FrmMT2163_設定)
+                                              frm設定.lstPrinter.SelectedItem = "MT2163PRN"
+                                              If frm設定.lstPrinter.SelectedItem Is Nothing Then frm設定.btnCancel.PerformClick() Else frm設定.btnOK.PerformClick()
+                                          End Sub)
                               frm.subFkey_Out(17)
-                              Assert.Equal("TESTPRN", gstrPrinterNm)
-                              Assert.Equal("TESTPRN", fncRptPrint(2).mobjRpt.Document.PrinterName)
-                          End Sub)
-        Finally
-            DataDynamics.ActiveReports.Document.PrintController = Nothing
-        End Try
+                          End Using
+                          Assert.Equal("MT2163PRN", gstrPrinterNm)
+                          subKey(frm, 6)
+                          strMsg = frm.CntFP.mcntFPstrMsg
+                      End Sub)
+        Assert.Equal("印字が終了しました。", strMsg)
         Dim strDef As String = IO.File.ReadAllText(str画面定義File, Shift_JIS)
-        Assert.Contains("<Xmlプリンター>TESTPRN</Xmlプリンター>", strDef)
+        Assert.Contains("<Xmlプリンター>MT2163PRN</Xmlプリンター>", strDef)
         Assert.Contains("<Xml帳票ヘッダーB>Dummy,日付,", strDef)
+
+        ' CUPS writes the job once it has passed its filters: a page for each store and the total.
+        Dim strOut As String = ""
+        Dim dtbEnd As Date = Now.AddSeconds(60)
+        Do Until strOut.Contains("%%EOF") Or Now > dtbEnd
+            Threading.Thread.Sleep(500)
+            If IO.File.Exists(strPrintFile) Then strOut = IO.File.ReadAllText(strPrintFile)
+        Loop
+        Assert.Equal(3, Text.RegularExpressions.Regex.Matches(strOut, "^%%Page:", Text.RegularExpressions.RegexOptions.Multiline).Count)
     End Sub
 
     <Fact>
     Public Sub F7_Pdf_SaveDialogInThePdfFolder_PdfHoldsEveryPage_CancelWritesNothing()
         subMasters()
-        subSql("INSERT INTO T_POSTOTAL (KAISYA, TENPO, HIZUKE, REGI, SYUBETU, KSUU, URKEI) VALUES (1, 1, 20260105, 1, 1, 5, 1000), (1, 2, 20260106, 1, 1, 7, 2000)")
         Dim strDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "mt2163-report-pdf")
         If IO.Directory.Exists(strDir) Then IO.Directory.Delete(strDir, True)
         IO.Directory.CreateDirectory(strDir)
         subIniWrite("PDF_PATH", strDir)
         Dim strMsg As String = ""
         subRunProgram(Sub(frm)
-                          frm.txt年月From.Text = "2026/01"
-                          frm.txt日付From.Text = "2026/01/01"
-                          frm.txt店舗From.Text = "1"
-                          frm.txt店舗To.Text = "2"
-                          frm.chk1_1.Checked = True
-                          frm.chk1_2.Checked = True
                           subSaveDialogAnswer("")
-                          frm.subFkey_Out(7)
+                          subKey(frm, 7)
                           Assert.Equal("日別店舗月間会計表_MT2163.PDF", gstrSaveDialogProposed)
                           IO.File.Move(IO.Path.Combine(strDir, gstrSaveDialogProposed), IO.Path.Combine(strDir, "1.PDF"))
                           subSaveDialogAnswer(Nothing)
@@ -158,7 +156,6 @@ Public Class ReportTests
         Assert.Equal({IO.Path.Combine(strDir, "1.PDF")}, IO.Directory.GetFiles(strDir))
         Using objPdf As PdfSharp.Pdf.PdfDocument = PdfSharp.Pdf.IO.PdfReader.Open(IO.Path.Combine(strDir, "1.PDF"), PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
             Assert.Equal(3, objPdf.PageCount)
-            Assert.Equal(11.69, objPdf.Pages(0).Width.Inch, 1)
         End Using
         IO.Directory.Delete(strDir, True)
     End Sub

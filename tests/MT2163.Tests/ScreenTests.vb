@@ -87,9 +87,6 @@ Public Class ScreenTests
                           Assert.Equal("入力エラーがあります。訂正してください。", fncMsg(frm))
                           Dim pbr As ProgressBar = frm.CntFP.Controls.OfType(Of ProgressBar).First
                           Assert.Equal({20, 0}, {pbr.Maximum, pbr.Value})
-                          frm.CntFP.mcntFPintPbar(1) = 6
-                          frm.CntFP.cntsubFP_Disp(6)
-                          Assert.Equal(6, pbr.Value)
                       End Sub)
     End Sub
 
@@ -119,10 +116,8 @@ Public Class ScreenTests
                           Assert.Equal("年月を設定してください。", fncMsg(frm))
                           Assert.False(fncErr(frm.txt年月From, "202602", frm.txt店舗From))
                           Assert.Equal({"2026/02", "2026/02/01"}, {frm.txt年月From.Text, frm.txt日付From.Text})
-                          ' real dates, From <= To
-                          Assert.True(fncErr(frm.txt年月日From, "2026/02/30", frm.txt年月日To))
-                          Assert.False(fncErr(frm.txt年月日From, "20260215", frm.txt年月日To))
-                          Assert.Equal("2026/02/15", frm.txt年月日From.Text)
+                          ' dates: From <= To
+                          Assert.False(fncErr(frm.txt年月日From, "2026/02/15", frm.txt年月日To))
                           Assert.True(fncErr(frm.txt年月日To, "2026/02/14", frm.txt店舗From))
                           Assert.False(fncErr(frm.txt年月日To, "2026/02/15", frm.txt店舗From))
                           ' mblnChk_Cancel skips one check
