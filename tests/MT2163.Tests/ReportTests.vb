@@ -19,19 +19,6 @@ Public Class ReportTests
         frm.subFkey_Out(intKey)
     End Sub
 
-    ''' <summary>Runs subAction once, from a timer, on the first shown form of type T (the window a key opens).</summary>
-    Private Function fncOnForm(Of T As Form)(ByVal subAction As Action(Of T)) As Timer
-        Dim tmr As New Timer With {.Interval = 200}
-        AddHandler tmr.Tick, Sub()
-                                 Dim frm As T = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible)
-                                 If frm Is Nothing Then Exit Sub
-                                 tmr.Stop()
-                                 subAction(frm)
-                             End Sub
-        tmr.Start()
-        Return tmr
-    End Function
-
     ''' <summary>gdtbMain as the data passes leave it: stores 1, 2 and 99999, intDays days from 2026/01/01.</summary>
     Private Sub subMain(ByVal frm As Frmプリント範囲.mFrmプリント範囲, Optional ByVal intDays As Integer = 31)
         frm.txt年月From.Text = "2026/01"
@@ -71,10 +58,10 @@ Public Class ReportTests
         subIniWrite()
         Dim objDoc As DataDynamics.ActiveReports.Document = Nothing
         subRunProgram(Sub(frm)
-                          Using fncOnForm(Sub(frmRpt As mFrmRptPrint)
-                                              objDoc = frmRpt.mobjRpt.Document
-                                              frmRpt.Close()
-                                          End Sub)
+                          Using fncOnDialog("", Sub(frmRpt As mFrmRptPrint)
+                                                    objDoc = frmRpt.mobjRpt.Document
+                                                    frmRpt.Close()
+                                                End Sub)
                               subKey(frm, 5)
                           End Using
                       End Sub)
@@ -110,10 +97,10 @@ Public Class ReportTests
         If IO.File.Exists(strPrintFile) Then IO.File.Delete(strPrintFile)
         Dim strMsg As String = ""
         subRunProgram(Sub(frm)
-                          Using fncOnForm(Sub(frm設定 As FrmMT2163_設定)
-                                              frm設定.lstPrinter.SelectedItem = "MT2163PRN"
-                                              If frm設定.lstPrinter.SelectedItem Is Nothing Then frm設定.btnCancel.PerformClick() Else frm設定.btnOK.PerformClick()
-                                          End Sub)
+                          Using fncOnDialog("", Sub(frm設定 As FrmMT2163_設定)
+                                                    frm設定.lstPrinter.SelectedItem = "MT2163PRN"
+                                                    If frm設定.lstPrinter.SelectedItem Is Nothing Then frm設定.btnCancel.PerformClick() Else frm設定.btnOK.PerformClick()
+                                                End Sub)
                               frm.subFkey_Out(17)
                           End Using
                           Assert.Equal("MT2163PRN", gstrPrinterNm)

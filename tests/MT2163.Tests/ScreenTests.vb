@@ -28,16 +28,6 @@ Public Class ScreenTests
         frm.ActiveControl = txtNext
     End Sub
 
-    ''' <summary>Runs subAction on each shown form titled strTitle (the subAction closes it) until the timer is disposed.</summary>
-    Private Function fncOnDialog(ByVal strTitle As String, ByVal subAction As Action(Of Form)) As Timer
-        fncOnDialog = New Timer With {.Interval = 100}
-        AddHandler fncOnDialog.Tick, Sub()
-                                         Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible And f.Text = strTitle)
-                                         If frm IsNot Nothing Then subAction(frm)
-                                     End Sub
-        fncOnDialog.Start()
-    End Function
-
     Private Sub subPick(ByVal frm As Form, ParamArray intItem() As Integer)
         For Each inti As Integer In intItem
             frm.Controls.OfType(Of CheckedListBox).First.SetItemChecked(inti, True)
@@ -152,10 +142,10 @@ Public Class ScreenTests
         subIniWrite()
         subRunProgram(Sub(frm)
                           Dim subCode = Sub(strCd As String)
-                                            Using fncOnDialog("担当者入力", Sub(dlg)
-                                                                           dlg.Controls(0).Text = strCd
-                                                                           CType(dlg.Controls(1), Button).PerformClick()
-                                                                       End Sub)
+                                            Using fncOnDialog(Of Form)("担当者入力", Sub(dlg)
+                                                                                    dlg.Controls(0).Text = strCd
+                                                                                    CType(dlg.Controls(1), Button).PerformClick()
+                                                                                End Sub)
                                                 frm.subFkey_Out(13)
                                             End Using
                                         End Sub
@@ -181,7 +171,7 @@ Public Class ScreenTests
         subDef("店舗", 2, "0010")
         subDef("季節", 2, "0010")
 
-        Dim tmr店舗 As Timer = fncOnDialog("店舗選択", Sub(dlg) subPick(dlg, 0, 2))
+        Dim tmr店舗 As Timer = fncOnDialog(Of Form)("店舗選択", Sub(dlg) subPick(dlg, 0, 2))
         subRunProgram(Sub(frm)
                           With frm.gFrm店舗選択
                               Assert.Equal(3, .mintTenpo_Max)
@@ -190,10 +180,10 @@ Public Class ScreenTests
                           End With
 
                           Dim intOpen As Integer = 0
-                          Using fncOnDialog("シーズン選択", Sub(dlg)
-                                                             intOpen += 1
-                                                             subPick(dlg, 1)
-                                                         End Sub)
+                          Using fncOnDialog(Of Form)("シーズン選択", Sub(dlg)
+                                                                      intOpen += 1
+                                                                      subPick(dlg, 1)
+                                                                  End Sub)
                               For inti As Integer = 1 To 2
                                   frm.ActiveControl = frm.txt季節From
                                   frm.ActiveControl = frm.txt店舗From

@@ -116,4 +116,17 @@ Public Module TestProgram
         If exErr IsNot Nothing Then Throw New Exception("in the program run: " & exErr.Message, exErr)
     End Sub
 
+    ''' <summary>
+    ''' Runs subAction, from a timer, on each shown form of type T titled strTitle ("" any title: the
+    ''' window a key opens) until the timer is disposed; subAction closes the form.
+    ''' </summary>
+    Public Function fncOnDialog(Of T As Form)(ByVal strTitle As String, ByVal subAction As Action(Of T)) As Timer
+        fncOnDialog = New Timer With {.Interval = 100}
+        AddHandler fncOnDialog.Tick, Sub()
+                                         Dim frm As T = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible And (strTitle = "" Or f.Text = strTitle))
+                                         If frm IsNot Nothing Then subAction(frm)
+                                     End Sub
+        fncOnDialog.Start()
+    End Function
+
 End Module
