@@ -186,6 +186,10 @@ Partial Public Class mFrmMT2163
         '画面定義変数の設定
         subXml_画面定義_Read()
 
+        ' A definition file that could not be read has closed the form, and FormClosed has cleared
+        ' the objects below.
+        If gobjCommDB Is Nothing Then Exit Sub
+
         'システムマスター読込み
         gobjSystm.subシステム_Clear_All()
         gobjSystm.mudtSYSTM(0).mintKAISYA = gintIni会社
@@ -1997,8 +2001,6 @@ Partial Public Class mFrmMT2163
             .CntFP.cntsubFP_Disp(5)
 
             mdecRec_Cnt = gdtbMain.Rows.Count
-
-            mdecRec_Cnt = 1
 
             If mdecRec_Cnt = 0 Then
                 With gobjCommDB

@@ -80,6 +80,17 @@ Public Class StartTests
 
         Assert.Equal("画面定義ファイルが読み込めません。終了します。",
                      fncStartFault(Sub(strDir) File.WriteAllText(Path.Combine(strDir, "INI", "MT2163_日別店舗月間会計表.xml"), "<XmlData>", Shift_JIS)))
+
+        ' After that message the start ends without running on into the objects that the close cleared.
+        File.WriteAllText(str画面定義File, "<XmlData>", Shift_JIS)
+        Dim exLoad As Exception = Nothing
+        Dim subErr As New Threading.ThreadExceptionEventHandler(Sub(sender, e) exLoad = e.Exception)
+        AddHandler Application.ThreadException, subErr
+        Using tmrMsg As Timer = fncOnDialog(Of Form)("MT2163", Sub(frm) frm.Close())
+            subRunProgram(Sub(frm) Assert.Fail("the screen opened"))
+        End Using
+        RemoveHandler Application.ThreadException, subErr
+        Assert.Null(exLoad)
     End Sub
 
     <Fact>
