@@ -10,12 +10,12 @@ Namespace Frmプリント範囲
         Public Event Frmプリント範囲_TxtIn(ByVal e As Integer)
         Public Event Frmプリント範囲_Got(ByVal e As Integer)
         Public Event Frmプリント範囲_Lost(ByVal e As Integer)
-        Public Event Frmプリント範囲_Txtchg(ByVal e As Integer)
+        Public Event Frmプリント範囲_TxtChg(ByVal e As Integer)
         Public Event Frmプリント範囲_Rbn1Chg(ByVal e As Integer)
         Public Event Frmプリント範囲_Rbn2Chg(ByVal e As Integer)
         Public Event Frmプリント範囲_Rbn3Chg(ByVal e As Integer)
         Public Event Frmプリント範囲_Chk1Chg(ByVal e As Integer)
-        Public Event Frmプリント範囲_Chk2chg(ByVal e As Integer)
+        Public Event Frmプリント範囲_Chk2Chg(ByVal e As Integer)
 
         Public gudt項目Data() As udt項目Data
         Public gudtCommandData() As udtCommandData
@@ -261,7 +261,7 @@ Namespace Frmプリント範囲
             ElseIf intG = 1 Then
                 RaiseEvent Frmプリント範囲_Chk1Chg(intN)
             Else
-                RaiseEvent Frmプリント範囲_Chk2chg(intN)
+                RaiseEvent Frmプリント範囲_Chk2Chg(intN)
             End If
 
         End Sub
@@ -392,7 +392,7 @@ Namespace Frmプリント範囲
         Private Sub txt_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
 
             If sender Is txt年月From Then sub基準日付()
-            RaiseEvent Frmプリント範囲_Txtchg(fnc番号(sender))
+            RaiseEvent Frmプリント範囲_TxtChg(fnc番号(sender))
 
         End Sub
 #End Region

@@ -26,7 +26,7 @@ Public Class RptMT2163_Out
     ''' is constructed. Rows added after that are never fetched. The same count becomes the progress
     ''' bar maximum in DataInitialize.
     ''' </summary>
-    Private mintDitailMax As Integer = gdtbMain.Rows.Count '明細ループ用
+    Private mintDetailMax As Integer = gdtbMain.Rows.Count '明細ループ用
 
     Private mintMaxPage As Integer      '総ページ数を保持
 
@@ -416,7 +416,7 @@ Public Class RptMT2163_Out
         Me.Fields("DATE").Value = Format(Now, "印字日時 : yyyy年MM月dd日 HH:mm:ss")
 
         'プログレスバー入力されている場合のプログレスバー設定
-        gcntFP.mcntFPintPbar(0) = mintDitailMax
+        gcntFP.mcntFPintPbar(0) = mintDetailMax
 
 
     End Sub
@@ -441,7 +441,7 @@ Public Class RptMT2163_Out
         i = 0
 
         'EOFならイベントを終了
-        If Me.mintI > mintDitailMax - 1 Then
+        If Me.mintI > mintDetailMax - 1 Then
             eArgs.EOF = True
             Exit Sub
         End If
@@ -552,7 +552,7 @@ Public Class RptMT2163_Out
         Dim strSort As String = " POSY "   'チェック順に取得するように設定
 
         'dataView作成
-        Call subdtbTilet_New_Set(dtbTitle)
+        Call subdtbTitle_New_Set(dtbTitle)
 
         '帳票スタイル作成
         Call Sub検索条件格納(dtbTitle, j)
@@ -737,26 +737,24 @@ Public Class RptMT2163_Out
     '-----------------------------------------------------------------------------------------------
     '-----------------------------------------------------------------------------------------------
 
-    Private Sub subdtbTilet_New_Set(ByRef dtbtitle As DataTable)
+    Private Sub subdtbTitle_New_Set(ByRef dtbTitle As DataTable)
 
         ' Clear removes rows only. The table must have no columns yet, because Columns.Add throws
         ' when a column of that name already exists.
-        dtbtitle.Clear()
+        dtbTitle.Clear()
 
         'テーブル項目作成
-        dtbtitle.Columns.Add("NAME", GetType(String))             '項目名
-        dtbtitle.Columns.Add("POSY", GetType(Int32))              '印字年表示Ｙ座標
-        dtbtitle.Columns.Add("FROM", GetType(String))             'From値
-        ' The column is named "To" but rows write "TO". DataTable column lookup falls back to a
-        ' case-insensitive match when only one column matches, so both names reach this column.
-        dtbtitle.Columns.Add("To", GetType(String))              'To値
-        dtbtitle.Columns.Add("TOFLAG", GetType(Int32))            'To表示フラグ
+        dtbTitle.Columns.Add("NAME", GetType(String))             '項目名
+        dtbTitle.Columns.Add("POSY", GetType(Int32))              '印字年表示Ｙ座標
+        dtbTitle.Columns.Add("FROM", GetType(String))             'From値
+        dtbTitle.Columns.Add("TO", GetType(String))              'To値
+        dtbTitle.Columns.Add("TOFLAG", GetType(Int32))            'To表示フラグ
         'デフォールト値設定
-        dtbtitle.Columns("NAME").DefaultValue = ""             '項目名
-        dtbtitle.Columns("POSY").DefaultValue = 0              '印字年表示Ｙ座標
-        dtbtitle.Columns("FROM").DefaultValue = ""             'From値
-        dtbtitle.Columns("To").DefaultValue = ""              'To値
-        dtbtitle.Columns("TOFLAG").DefaultValue = 0            'To表示フラグ
+        dtbTitle.Columns("NAME").DefaultValue = ""             '項目名
+        dtbTitle.Columns("POSY").DefaultValue = 0              '印字年表示Ｙ座標
+        dtbTitle.Columns("FROM").DefaultValue = ""             'From値
+        dtbTitle.Columns("TO").DefaultValue = ""              'To値
+        dtbTitle.Columns("TOFLAG").DefaultValue = 0            'To表示フラグ
     End Sub
 
     '-----------------------------------------------------------------------------------------------
@@ -1013,7 +1011,7 @@ Public Class RptMT2163_Out
                         dtbRow("POSY") = objData.gudt項目Data(i).mintPosY
                         dtbRow("NAME") = Replace(objData.gudt項目Data(i).mstrName, "*", "")
                         dtbRow("FROM") = gFrmプリント範囲.txt品番From.Text
-                        dtbRow("TO") = gFrmプリント範囲.txt品番to.Text
+                        dtbRow("TO") = gFrmプリント範囲.txt品番To.Text
                         dtbRow("TOFLAG") = objData.gudt項目Data(i).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbRow)
                     End If
@@ -1116,16 +1114,16 @@ Public Class RptMT2163_Out
     '-----------------------------------------------------------------------------------------------
     '-----------------------------------------------------------------------------------------------
 
-    Private Sub Sub検索条件設定(ByVal dtbTitle As DataTable, ByVal intmax As Integer)
+    Private Sub Sub検索条件設定(ByVal dtbTitle As DataTable, ByVal intMax As Integer)
 
         ' Copies the sorted condition rows into label slots 1 to 10. Name and From are made
         ' visible for every filled slot, even when From is empty.
         Dim dtbRow As DataRow
 
-        ' intmax is the last row index, so Rows(j) stays in range as long as it equals the row
+        ' intMax is the last row index, so Rows(j) stays in range as long as it equals the row
         ' count minus one. Row j fills label slot j+1. Only indexes 0 to 9 have a slot, so a row
         ' from the eleventh on is read but not printed.
-        For j As Integer = 0 To intmax
+        For j As Integer = 0 To intMax
 
             dtbRow = dtbTitle.Rows(j)
 

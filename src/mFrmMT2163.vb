@@ -151,7 +151,7 @@ Partial Public Class mFrmMT2163
         gintIni端末 = CInt(gobjCommDB.Xml初期設定.Xml端末)
         gstrIni端末名称 = gobjCommDB.Xml初期設定.Xml端末名称
         glngIni担当者 = CLng(gobjCommDB.Xml初期設定.Xml担当者)
-        gintInt複数起動 = CInt(gobjCommDB.Xml初期設定.Xml複数起動)
+        gintIni複数起動 = CInt(gobjCommDB.Xml初期設定.Xml複数起動)
 
         gstrIniオラクル = gobjCommDB.Xml初期設定.Xmlオラクル
         gstrIniCSV_READ_PATH = gobjCommDB.Xml初期設定.XmlCSV_READ_PATH
@@ -232,14 +232,14 @@ Partial Public Class mFrmMT2163
             AddHandler .Frmプリント範囲_TxtIn, AddressOf gFrmプリント範囲_TxtIn
             AddHandler .Frmプリント範囲_Lost, AddressOf gFrmプリント範囲_Lost
             AddHandler .Frmプリント範囲_Got, AddressOf gFrmプリント範囲_Got
-            AddHandler .Frmプリント範囲_Txtchg, AddressOf gFrmプリント範囲_TxtChg
+            AddHandler .Frmプリント範囲_TxtChg, AddressOf gFrmプリント範囲_TxtChg
 
             AddHandler .Frmプリント範囲_Rbn1Chg, AddressOf gFrmプリント範囲_Rbn1Chg
             AddHandler .Frmプリント範囲_Rbn2Chg, AddressOf gFrmプリント範囲_Rbn2Chg
             AddHandler .Frmプリント範囲_Rbn3Chg, AddressOf gFrmプリント範囲_Rbn3Chg
 
             AddHandler .Frmプリント範囲_Chk1Chg, AddressOf gFrmプリント範囲_Chk1Chg
-            AddHandler .Frmプリント範囲_Chk2chg, AddressOf gFrmプリント範囲_Chk2Chg
+            AddHandler .Frmプリント範囲_Chk2Chg, AddressOf gFrmプリント範囲_Chk2Chg
 
             .mstr画面定義_File = mstr画面定義_File
 
@@ -413,18 +413,18 @@ Partial Public Class mFrmMT2163
 
             If .gudtラジオボックス項目Data(inti).mintFlag = 1 Then
                 'プリント案内
-                If gudtCommandData(1).mstrConnand = Nothing Then
+                If gudtCommandData(1).mstrCommand = Nothing Then
                     .gudtラジオボックス項目Data(inti).mblnchkNm6_Chk = True
                 Else
 
-                    If Not IsNumeric(gudtCommandData(1).mstrConnand) Then
+                    If Not IsNumeric(gudtCommandData(1).mstrCommand) Then
                         .gudtラジオボックス項目Data(inti).mblnchkNm6_Chk = True
                     Else
-                        If CInt(gudtCommandData(1).mstrConnand) = 0 Then
+                        If CInt(gudtCommandData(1).mstrCommand) = 0 Then
                             .gudtラジオボックス項目Data(inti).mblnchkNm6_Chk = True
                         Else
 
-                            Select Case CInt(gudtCommandData(1).mstrConnand)
+                            Select Case CInt(gudtCommandData(1).mstrCommand)
                                 Case 1
                                     .gudtラジオボックス項目Data(inti).mblnchkNm1_Chk = True
                                 Case 2
@@ -887,15 +887,15 @@ Partial Public Class mFrmMT2163
 
             Select Case inti
                 Case 0
-                    gudtCommandData(1).mstrConnand = strData(0)
+                    gudtCommandData(1).mstrCommand = strData(0)
                 Case 1
-                    gudtCommandData(2).mstrConnand = strData(1)
+                    gudtCommandData(2).mstrCommand = strData(1)
                 Case 2
-                    gudtCommandData(3).mstrConnand = strData(2)
+                    gudtCommandData(3).mstrCommand = strData(2)
                 Case 3
-                    gudtCommandData(4).mstrConnand = strData(3)
+                    gudtCommandData(4).mstrCommand = strData(3)
                 Case 4
-                    gudtCommandData(5).mstrConnand = strData(4)
+                    gudtCommandData(5).mstrCommand = strData(4)
             End Select
 
         Next
@@ -1485,7 +1485,7 @@ Partial Public Class mFrmMT2163
 
     End Sub
 
-    Private Sub subRow_Syori(ByVal intTYpe As Integer, ByVal dROW As DataRow)
+    Private Sub subRow_Syori(ByVal intType As Integer, ByVal dROW As DataRow)
 
         Dim Key(1) As Object
         Dim drFIND As DataRow
@@ -1509,11 +1509,11 @@ Partial Public Class mFrmMT2163
                 drFIND = gdtbMain.Rows.Find(Key)
                 If drFIND Is Nothing Then
                 Else
-                    subMain_Update(intTYpe, drFIND, dROW)
+                    subMain_Update(intType, drFIND, dROW)
                 End If
 
             Else
-                subMain_Update(intTYpe, drFIND, dROW)
+                subMain_Update(intType, drFIND, dROW)
             End If
 
         End If
@@ -1535,11 +1535,11 @@ Partial Public Class mFrmMT2163
                 drFIND = gdtbMain.Rows.Find(Key)
                 If drFIND Is Nothing Then
                 Else
-                    subMain_Update(intTYpe, drFIND, dROW)
+                    subMain_Update(intType, drFIND, dROW)
                 End If
 
             Else
-                subMain_Update(intTYpe, drFIND, dROW)
+                subMain_Update(intType, drFIND, dROW)
             End If
 
         End If

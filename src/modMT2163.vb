@@ -47,7 +47,7 @@ Public Module modMT2163
     Public gintIni端末 As Integer
     Public gstrIni端末名称 As String = ""
     Public glngIni担当者 As Long
-    Public gintInt複数起動 As Integer
+    Public gintIni複数起動 As Integer
     Public gstrIniオラクル As String = ""
     Public gstrIniCSV_READ_PATH As String = ""
     Public gstrIniCSV_READ_PATHLast As String = ""
@@ -149,7 +149,7 @@ Public Module modMT2163
     End Structure
 
     Public Structure udtCommandData
-        Public mstrConnand As String
+        Public mstrCommand As String
     End Structure
 
     ''' <summary>チェックボックス・ラジオボックスの定義（グループと８つの選択肢）</summary>
