@@ -1,7 +1,7 @@
 ''' <summary>
-''' Monthly sales trend report with one group per store and store code 99999 as the total group.
-''' Detail rows come from gdtbMain, one for each FetchData call, and the group header lists the
-''' conditions chosen on gFrmプリント範囲.
+''' Daily accounting report for one month, with one group per store and store code 99999 as the
+''' total group. Detail rows come from gdtbMain, one for each FetchData call, and the group header
+''' lists the conditions chosen on gFrmプリント範囲.
 ''' </summary>
 Public Class RptMT2163_Out
     Inherits DataDynamics.ActiveReports.ActiveReport
@@ -16,7 +16,7 @@ Public Class RptMT2163_Out
     ''' Shading counter that Detail_Format reads and advances and GrpHead_Format resets to 1.
     ''' FetchData declares its own local i, which does not touch this one.
     ''' </summary>
-    Dim i As Integer = 1
+    Dim mintDetailCnt As Integer = 1
 
     Private mintGyo As Integer          '印字行の変数
     Private mintDataMax As Integer      '印字範囲
@@ -396,7 +396,7 @@ Public Class RptMT2163_Out
         Me.Fields.Add("PADJ")
 
         'カウンター初期化
-        i = 0
+        mintDetailCnt = 0
         mintPage = 0
         mintGyo = 0
         mbln1LinePrint = True
@@ -501,13 +501,13 @@ Public Class RptMT2163_Out
         ' An even count shades the row. GrpHead_Format sets the counter back to 1 at every store,
         ' so each store's first row is White and its second WhiteSmoke, whatever count the
         ' previous store ended on.
-        If (i Mod 2 = 0) Then
+        If (mintDetailCnt Mod 2 = 0) Then
             Me.Detail.BackColor = Color.WhiteSmoke()
         Else
             Me.Detail.BackColor = Color.White()
         End If
 
-        i = i + 1
+        mintDetailCnt = mintDetailCnt + 1
 
     End Sub
 
@@ -528,7 +528,7 @@ Public Class RptMT2163_Out
         End Select
 
         ' Restarts the row shading for the new store; see Detail_Format.
-        i = 1
+        mintDetailCnt = 1
 
     End Sub
 
@@ -583,79 +583,79 @@ Public Class RptMT2163_Out
         dtbTitle = Nothing
 
         'ラジオボタン１
-        Dim objRbn3 As Integer = 2
+        Dim intRbn2 As Integer = 2
         ' The index and the type variable decide the text: lbl11 uses entry 2 with gintRbn2_Type,
         ' lbl12 entry 1 with gintRbn1_Type, and lbl13 entry 3 with gintRbn3_Type. A label is shown
         ' only when its entry's flag is 1. A type outside 1 to 8 leaves the label visible with its
         ' layout text.
-        If gudtラジオボックス項目Data(objRbn3).mintFlag = 1 Then
+        If gudtラジオボックス項目Data(intRbn2).mintFlag = 1 Then
             Me.lbl11.Visible = True
             Select Case gintRbn2_Type
                 Case 1
-                    Me.lbl11.Text = gudtラジオボックス項目Data(objRbn3).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn3).mstrchkNm1
+                    Me.lbl11.Text = gudtラジオボックス項目Data(intRbn2).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn2).mstrchkNm1
                 Case 2
-                    Me.lbl11.Text = gudtラジオボックス項目Data(objRbn3).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn3).mstrchkNm2
+                    Me.lbl11.Text = gudtラジオボックス項目Data(intRbn2).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn2).mstrchkNm2
                 Case 3
-                    Me.lbl11.Text = gudtラジオボックス項目Data(objRbn3).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn3).mstrchkNm3
+                    Me.lbl11.Text = gudtラジオボックス項目Data(intRbn2).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn2).mstrchkNm3
                 Case 4
-                    Me.lbl11.Text = gudtラジオボックス項目Data(objRbn3).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn3).mstrchkNm4
+                    Me.lbl11.Text = gudtラジオボックス項目Data(intRbn2).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn2).mstrchkNm4
                 Case 5
-                    Me.lbl11.Text = gudtラジオボックス項目Data(objRbn3).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn3).mstrchkNm5
+                    Me.lbl11.Text = gudtラジオボックス項目Data(intRbn2).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn2).mstrchkNm5
                 Case 6
-                    Me.lbl11.Text = gudtラジオボックス項目Data(objRbn3).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn3).mstrchkNm6
+                    Me.lbl11.Text = gudtラジオボックス項目Data(intRbn2).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn2).mstrchkNm6
                 Case 7
-                    Me.lbl11.Text = gudtラジオボックス項目Data(objRbn3).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn3).mstrchkNm7
+                    Me.lbl11.Text = gudtラジオボックス項目Data(intRbn2).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn2).mstrchkNm7
                 Case 8
-                    Me.lbl11.Text = gudtラジオボックス項目Data(objRbn3).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn3).mstrchkNm8
+                    Me.lbl11.Text = gudtラジオボックス項目Data(intRbn2).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn2).mstrchkNm8
             End Select
         End If
         'ラジオボタン２
-        Dim objRbn2 As Integer = 1
+        Dim intRbn1 As Integer = 1
         ' Same pattern for lbl12, with entry 1 and gintRbn1_Type.
-        If gudtラジオボックス項目Data(objRbn2).mintFlag = 1 Then
+        If gudtラジオボックス項目Data(intRbn1).mintFlag = 1 Then
             Me.lbl12.Visible = True
             Select Case gintRbn1_Type
                 Case 1
-                    Me.lbl12.Text = gudtラジオボックス項目Data(objRbn2).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn2).mstrchkNm1
+                    Me.lbl12.Text = gudtラジオボックス項目Data(intRbn1).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn1).mstrchkNm1
                 Case 2
-                    Me.lbl12.Text = gudtラジオボックス項目Data(objRbn2).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn2).mstrchkNm2
+                    Me.lbl12.Text = gudtラジオボックス項目Data(intRbn1).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn1).mstrchkNm2
                 Case 3
-                    Me.lbl12.Text = gudtラジオボックス項目Data(objRbn2).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn2).mstrchkNm3
+                    Me.lbl12.Text = gudtラジオボックス項目Data(intRbn1).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn1).mstrchkNm3
                 Case 4
-                    Me.lbl12.Text = gudtラジオボックス項目Data(objRbn2).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn2).mstrchkNm4
+                    Me.lbl12.Text = gudtラジオボックス項目Data(intRbn1).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn1).mstrchkNm4
                 Case 5
-                    Me.lbl12.Text = gudtラジオボックス項目Data(objRbn2).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn2).mstrchkNm5
+                    Me.lbl12.Text = gudtラジオボックス項目Data(intRbn1).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn1).mstrchkNm5
                 Case 6
-                    Me.lbl12.Text = gudtラジオボックス項目Data(objRbn2).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn2).mstrchkNm6
+                    Me.lbl12.Text = gudtラジオボックス項目Data(intRbn1).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn1).mstrchkNm6
                 Case 7
-                    Me.lbl12.Text = gudtラジオボックス項目Data(objRbn2).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn2).mstrchkNm7
+                    Me.lbl12.Text = gudtラジオボックス項目Data(intRbn1).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn1).mstrchkNm7
                 Case 8
-                    Me.lbl12.Text = gudtラジオボックス項目Data(objRbn2).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn2).mstrchkNm8
+                    Me.lbl12.Text = gudtラジオボックス項目Data(intRbn1).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn1).mstrchkNm8
             End Select
         End If
 
         'ラジオボタン３
-        Dim objRbn1 As Integer = 3
+        Dim intRbn3 As Integer = 3
         ' Same pattern for lbl13, with entry 3 and gintRbn3_Type.
-        If gudtラジオボックス項目Data(objRbn1).mintFlag = 1 Then
+        If gudtラジオボックス項目Data(intRbn3).mintFlag = 1 Then
             Me.lbl13.Visible = True
             Select Case gintRbn3_Type
                 Case 1
-                    Me.lbl13.Text = gudtラジオボックス項目Data(objRbn1).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn1).mstrchkNm1
+                    Me.lbl13.Text = gudtラジオボックス項目Data(intRbn3).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn3).mstrchkNm1
                 Case 2
-                    Me.lbl13.Text = gudtラジオボックス項目Data(objRbn1).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn1).mstrchkNm2
+                    Me.lbl13.Text = gudtラジオボックス項目Data(intRbn3).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn3).mstrchkNm2
                 Case 3
-                    Me.lbl13.Text = gudtラジオボックス項目Data(objRbn1).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn1).mstrchkNm3
+                    Me.lbl13.Text = gudtラジオボックス項目Data(intRbn3).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn3).mstrchkNm3
                 Case 4
-                    Me.lbl13.Text = gudtラジオボックス項目Data(objRbn1).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn1).mstrchkNm4
+                    Me.lbl13.Text = gudtラジオボックス項目Data(intRbn3).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn3).mstrchkNm4
                 Case 5
-                    Me.lbl13.Text = gudtラジオボックス項目Data(objRbn1).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn1).mstrchkNm5
+                    Me.lbl13.Text = gudtラジオボックス項目Data(intRbn3).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn3).mstrchkNm5
                 Case 6
-                    Me.lbl13.Text = gudtラジオボックス項目Data(objRbn1).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn1).mstrchkNm6
+                    Me.lbl13.Text = gudtラジオボックス項目Data(intRbn3).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn3).mstrchkNm6
                 Case 7
-                    Me.lbl13.Text = gudtラジオボックス項目Data(objRbn1).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn1).mstrchkNm7
+                    Me.lbl13.Text = gudtラジオボックス項目Data(intRbn3).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn3).mstrchkNm7
                 Case 8
-                    Me.lbl13.Text = gudtラジオボックス項目Data(objRbn1).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(objRbn1).mstrchkNm8
+                    Me.lbl13.Text = gudtラジオボックス項目Data(intRbn3).mstrGbxNm & Space(2) & gudtラジオボックス項目Data(intRbn3).mstrchkNm8
             End Select
         End If
 

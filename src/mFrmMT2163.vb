@@ -2170,7 +2170,7 @@ Partial Public Class mFrmMT2163
 
                             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 
-                            inti = subPDFFile_Out()
+                            inti = fncPDFFile_Out()
 
                             If inti = 0 Then
                                 gintPrintType = 3
@@ -2305,7 +2305,7 @@ Partial Public Class mFrmMT2163
     ''' Uses the same file dialog as the CSV export, with PDF names and the PDF folder. It returns
     ''' the dialog status, and the caller opens the report form in PDF mode only on 0.
     ''' </summary>
-    Private Function subPDFFile_Out() As Integer
+    Private Function fncPDFFile_Out() As Integer
         With gobjCommDB
 
             .mstrCSV_Write_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "ＰＤＦ書出し"
