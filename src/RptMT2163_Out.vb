@@ -14,7 +14,6 @@ Public Class RptMT2163_Out
     Private mintI As Integer = 0 '設定したデータまでの件数
     ''' <summary>
     ''' Shading counter that Detail_Format reads and advances and GrpHead_Format resets to 1.
-    ''' FetchData declares its own local i, which does not touch this one.
     ''' </summary>
     Dim mintDetailCnt As Integer = 1
 
@@ -430,15 +429,6 @@ Public Class RptMT2163_Out
     '   備考： なし
     '-----------------------------------------------------------------------------------------------
     Private Sub RptMT2163_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
-
-
-        Dim cols As Integer = gdtbMain.Columns.Count '列数
-        Dim i As Integer  '随時更新される値を代入する変数。
-        Dim intマスター項目チェック(0) As Object
-        Dim s(1) As Object
-
-
-        i = 0
 
         'EOFならイベントを終了
         If Me.mintI > mintDetailMax - 1 Then

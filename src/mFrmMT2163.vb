@@ -720,7 +720,7 @@ Partial Public Class mFrmMT2163
         With gudtチェックボックス項目Data(intI)
 
             .mintFlag = CInt(strData(1))
-            .mstrGbxNm = CStr(strData(2))
+            .mstrGbxNm = strData(2)
             .mintLocationX = CInt(strData(3))
             .mintLocationY = CInt(strData(4))
             .mintSizeWidth = CInt(strData(5))
@@ -775,7 +775,7 @@ Partial Public Class mFrmMT2163
         With gudtラジオボックス項目Data(intI)
 
             .mintFlag = CInt(strData(1))
-            .mstrGbxNm = CStr(strData(2))
+            .mstrGbxNm = strData(2)
             .mintLocationX = CInt(strData(3))
             .mintLocationY = CInt(strData(4))
             .mintSizeWidth = CInt(strData(5))
@@ -856,7 +856,7 @@ Partial Public Class mFrmMT2163
             ' letters. All other items parse their bounds with CLng, so a non-numeric bound there
             ' fails the load.
             If intI = 16 Then
-                .mstrInitFrom = CStr(strData(13))
+                .mstrInitFrom = strData(13)
                 .mstrInitTo = strData(14).Trim
             Else
                 .mlngInitFrom = CLng(strData(13))
@@ -1146,7 +1146,6 @@ Partial Public Class mFrmMT2163
     '　ＣＳＶデータの書き出し処理
     '-------------------------------------------------------------------------------
     Private Sub subＣＳＶ書出処理()
-        Dim strSAVE_File_Name As String
         Dim intCSV_Status As Integer
 
         With gobjCommDB
@@ -1171,7 +1170,6 @@ Partial Public Class mFrmMT2163
 
         gobjCommDB.pfcCSV_Write_Main()
 
-        strSAVE_File_Name = gobjCommDB.mstrCSV_Write_File_Name
         intCSV_Status = gobjCommDB.mintCSV_Write_Status
 
         ' Status 0 means writing goes ahead. Status 1, status 2 and any other value only show a
@@ -1255,7 +1253,6 @@ Partial Public Class mFrmMT2163
 
         fncCSV_Write_Title = False
 
-        strData = ""
         strData = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "(" & gFrmプリント範囲.txt年月From.Text.Trim & ")(" & gstrPGMID & ")" & vbCrLf
 
         If gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, strData) Then
@@ -2207,8 +2204,6 @@ Partial Public Class mFrmMT2163
 
         End With
 
-        e = 0
-
     End Sub
 
     Private Function fnc実行条件チェック() As Boolean
@@ -2317,9 +2312,7 @@ Partial Public Class mFrmMT2163
             .pfcCSV_Write_Main()
         End With
         Dim intRESULT As Integer
-        Dim strTitle As String
 
-        strTitle = gobjCommDB.mstrCSV_Write_File_Name
         intRESULT = gobjCommDB.mintCSV_Write_Status
 
         Select Case intRESULT
