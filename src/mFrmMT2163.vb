@@ -987,7 +987,7 @@ Partial Public Class mFrmMT2163
 
         With gFrmプリント範囲
             If gintIni処理店舗 = 99999 Then
-                If .gudt項目Data(1).mintFlag = 1 Then
+                If .gudt項目Data(gCstrTenpo).mintFlag = 1 Then
                     .txt店舗From.Focus()
                 Else
                     .txt年月日From.Focus()
@@ -2231,11 +2231,11 @@ Partial Public Class mFrmMT2163
         With gFrm集計合計
             '共通項目
             'txtToTen 店舗
-            If gudt項目Data(1).mintFlag <> 0 Then
+            If gudt項目Data(gCstrTenpo).mintFlag <> 0 Then
                 If gintIni処理店舗 = 99999 Then
                     ' Flags 10 and 11 take the stores ticked in the store picker instead of a From
                     ' to To range.
-                    If gudt項目Data(1).mintFlag = 10 Or gudt項目Data(1).mintFlag = 11 Then
+                    If gudt項目Data(gCstrTenpo).mintFlag = 10 Or gudt項目Data(gCstrTenpo).mintFlag = 11 Then
                         sub店舗_範囲_To_集計()
                     Else
                         ' A range from 0 up to 99999 or more counts as all stores, and no store
