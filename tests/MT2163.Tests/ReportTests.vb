@@ -1,4 +1,4 @@
-''' <summary>Issue "report": display (F5), print (F6), PDF (F7), the printer setting (Shift+F5) and the report's rules.</summary>
+''' <summary>Display (F5), print (F6), PDF (F7), the printer setting (Shift+F5) and the report's rules.</summary>
 Public Class ReportTests
 
     ''' <summary>Stores 1 and 2 with tender names 1 to 3 only, their sales of January 2026 and a day's weather.</summary>

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Text.RegularExpressions
 
-''' <summary>Issue "screen": the print-range screen as the program sets it up, its keys, checks and pickers.</summary>
+''' <summary>The print-range screen as the program sets it up, its keys, checks and pickers.</summary>
 Public Class ScreenTests
 
     ''' <summary>Sets comma field intField of row Xml(strElem) in the screen definition file.</summary>

@@ -1,6 +1,6 @@
 Imports System.IO
 
-''' <summary>Issue "build": start, start faults and end of the program.</summary>
+''' <summary>Start, start faults and end of the program.</summary>
 Public Class StartTests
 
     <Fact>
